@@ -1,0 +1,60 @@
+Partial Class frmAccountOptions
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmdDelKey As System.Windows.Forms.Button
+    Friend WithEvents cmdNewKey As System.Windows.Forms.Button
+    Friend WithEvents cmbCDKey As System.Windows.Forms.ComboBox
+    Friend WithEvents pnlProduct As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents chkSpawn As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbProduct As System.Windows.Forms.ComboBox
+    Friend WithEvents chkRealm As System.Windows.Forms.CheckBox
+    Friend WithEvents lblProduct As System.Windows.Forms.Label
+    Friend WithEvents lblStatString As System.Windows.Forms.Label
+    Friend WithEvents lblCDKey As System.Windows.Forms.Label
+    Friend WithEvents lblEXPKey As System.Windows.Forms.Label
+    Friend WithEvents lblServer As System.Windows.Forms.Label
+    Friend WithEvents pnlStatstring As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents cmdEditStatstring As System.Windows.Forms.Button
+    Friend WithEvents txtStatString As System.Windows.Forms.TextBox
+    Friend WithEvents chkIdleSongChange As System.Windows.Forms.CheckBox
+    Friend WithEvents pnlIdleTime As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblIdleTime As System.Windows.Forms.Label
+    Friend WithEvents cmbIdleTime As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblIdleTimeMin As System.Windows.Forms.Label
+    Friend WithEvents pnlOptions As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlOKCancel As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlProfile As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pctProduct As System.Windows.Forms.PictureBox
+    Friend WithEvents tabCSS As System.Windows.Forms.TabPage
+    Friend WithEvents pnlCSS As System.Windows.Forms.SplitContainer
+    Friend WithEvents txtCSS As System.Windows.Forms.TextBox
+    Friend WithEvents pnlCustomStyle As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlCSSBG As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents optCSSBGColor As System.Windows.Forms.RadioButton
+    Friend WithEvents txtCSSBGColor As Entelechy.ColorSelectorBox
+    Friend WithEvents optCSSBGImage As System.Windows.Forms.RadioButton
+    Friend WithEvents cmdCSSBGImage As System.Windows.Forms.Button
+    Friend WithEvents lblCSSFont As System.Windows.Forms.Label
+    Friend WithEvents pnlCSSFont As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents cmbCSSFontFamily As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbCSSFontSize As System.Windows.Forms.ComboBox
+    Friend WithEvents lblCSSTimestamp As System.Windows.Forms.Label
+    Friend WithEvents txtCSSTimestamp As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSUser As System.Windows.Forms.Label
+    Friend WithEvents txtCSSUserColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSSelf As System.Windows.Forms.Label
+    Friend WithEvents txtCSSSelfColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSFriend As System.Windows.Forms.Label
+    Friend WithEvents txtCSSFriendColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSD2Emote As System.Windows.Forms.Label
+    Friend WithEvents txtCSSD2EmoteColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSText As System.Windows.Forms.Label
+    Friend WithEvents txtCSSTextColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSEmote As System.Windows.Forms.Label
+    Friend WithEvents txtCSSEmoteColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSInfo As System.Windows.Forms.Label
+    Friend WithEvents txtCSSInfoColor As Entelechy.ColorSelectorBox
+    Friend WithEvents lblCSSError As System.Windows.Forms.Label
+    Friend WithEvents txtCSSErrorColor As Entelechy.ColorSelectorBox
+
+End Class

@@ -1,0 +1,74 @@
+Public Class frmPromote
+    Dim bWhite As Boolean
+    Dim cWhite As Color
+    Dim cBlack As Color
+    Dim bSize As Byte
+
+    Public Sub New(ByVal IsWhite As Boolean, ByVal BlackTiles As Color, ByVal WhiteTiles As Color, ByVal Size As Byte)
+        InitializeComponent()
+        bWhite = IsWhite
+        cBlack = BlackTiles
+        cWhite = WhiteTiles
+        bSize = Size
+    End Sub
+
+    Private Sub frmPromote_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+        ' Tiles alternate like a board: queen and knight share one colour, bishop and rook the
+        ' other. The pattern is swapped for black pieces.
+        If bWhite Then
+            pctQueen.Image = GetPieceIco(Color.White, clsChess.PieceType.Queen).ToBitmap
+            pctQueen.BackColor = cWhite
+            pctBishop.Image = GetPieceIco(Color.White, clsChess.PieceType.Bishop).ToBitmap
+            pctBishop.BackColor = cBlack
+            pctRook.Image = GetPieceIco(Color.White, clsChess.PieceType.Rook).ToBitmap
+            pctRook.BackColor = cBlack
+            pctKnight.Image = GetPieceIco(Color.White, clsChess.PieceType.Knight).ToBitmap
+            pctKnight.BackColor = cWhite
+        Else
+            pctQueen.Image = GetPieceIco(Color.Black, clsChess.PieceType.Queen).ToBitmap
+            pctQueen.BackColor = cBlack
+            pctBishop.Image = GetPieceIco(Color.Black, clsChess.PieceType.Bishop).ToBitmap
+            pctBishop.BackColor = cWhite
+            pctRook.Image = GetPieceIco(Color.Black, clsChess.PieceType.Rook).ToBitmap
+            pctRook.BackColor = cWhite
+            pctKnight.Image = GetPieceIco(Color.Black, clsChess.PieceType.Knight).ToBitmap
+            pctKnight.BackColor = cBlack
+        End If
+    End Sub
+
+    Private Sub pctQueen_Click(sender As System.Object, e As System.EventArgs) Handles pctQueen.Click
+        ' Each piece maps to an unrelated DialogResult (Queen=Yes, Bishop=Abort, Rook=Retry,
+        ' Knight=Ignore), so the caller must decode the same mapping.
+        DialogResult = Windows.Forms.DialogResult.Yes
+        Close()
+    End Sub
+
+    Private Sub pctBishop_Click(sender As System.Object, e As System.EventArgs) Handles pctBishop.Click
+        DialogResult = Windows.Forms.DialogResult.Abort
+        Close()
+    End Sub
+
+    Private Sub pctRook_Click(sender As System.Object, e As System.EventArgs) Handles pctRook.Click
+        DialogResult = Windows.Forms.DialogResult.Retry
+        Close()
+    End Sub
+
+    Private Sub pctKnight_Click(sender As System.Object, e As System.EventArgs) Handles pctKnight.Click
+        DialogResult = Windows.Forms.DialogResult.Ignore
+        Close()
+    End Sub
+
+    Private Sub cmdCancel_Click(sender As Object, e As System.EventArgs) Handles cmdCancel.Click
+        DialogResult = Windows.Forms.DialogResult.Cancel
+        Close()
+    End Sub
+
+    Private Function GetPieceIco(ByVal pColor As Color, ByVal pType As clsChess.PieceType) As Icon
+        ' ChessPieces.dll must sit in the startup folder.
+        Dim Asm = Reflection.Assembly.LoadFile(Application.StartupPath & "\ChessPieces.dll")
+        ' The resource name is built from size, colour and piece, e.g. bSize 32 with a white queen
+        ' gives "ChessPieces.I32_W_Queen.ico". Any colour other than White maps to "B".
+        Dim reqStreamPC As IO.Stream = Asm.GetManifestResourceStream("ChessPieces.I" & bSize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
+        Return New Icon(reqStreamPC)
+    End Function
+End Class
