@@ -17,7 +17,7 @@ Module modMain
                 Console.WriteLine("==============================")
                 Console.WriteLine()
                 Console.Write("Waiting for Entelechy to close...")
-                Do While Process.GetProcessesByName("Entelechy").Count > 0
+                Do While Process.GetProcessesByName("Entelechy").Count > 0 OrElse IsRunningUnderMono()
                     Threading.Thread.Sleep(1000)
                     Console.Write(".")
                 Loop
@@ -54,7 +54,7 @@ Module modMain
                 Console.WriteLine()
                 Console.WriteLine("Update complete!")
 
-                Process.Start(fApp + "\Entelechy.exe")
+                Process.Start(IO.Path.Combine(fApp, "Entelechy.exe"))
             Else
                 Console.Clear()
                 Console.WriteLine("==============================")
@@ -88,7 +88,7 @@ Module modMain
                         Console.WriteLine("Rolling back changes...")
                         For Each f As String In My.Computer.FileSystem.GetFiles(fTmp + "\old", FileIO.SearchOption.SearchAllSubDirectories)
                             Dim fn As String
-                            fn = IO.Path.GetFileName(f)
+                            fn = f.Substring(My.Computer.FileSystem.GetDirectoryInfo(fTmp + "\old").FullName.Length + 1)
                             Console.WriteLine("Reverting " + fApp + "\" + fn + "...")
                             My.Computer.FileSystem.MoveFile(f, fApp + "\" + fn, True)
                         Next
@@ -97,7 +97,7 @@ Module modMain
                 End If
                 Console.WriteLine("Press any key to restart Entelechy.")
                 Console.ReadKey(True)
-                Process.Start(fApp + "\Entelechy.exe")
+                Process.Start(IO.Path.Combine(fApp, "Entelechy.exe"))
             End If
 
         End Try
@@ -117,9 +117,20 @@ Module modMain
         End Structure
     End Structure
 
+    'Under Mono the program runs as "mono", so its command line tells whether Entelechy.exe is running.
+    Private Function IsRunningUnderMono() As Boolean
+        For Each p As Process In Process.GetProcesses()
+            Try
+                If IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("Entelechy.exe") Then Return True
+            Catch ex As Exception
+            End Try
+        Next
+        Return False
+    End Function
+
     Private Function IsInsideFolder(baseDir As String, relPath As String) As Boolean
         Dim root As String = IO.Path.GetFullPath(baseDir).TrimEnd("\"c, "/"c) + IO.Path.DirectorySeparatorChar
-        Dim full As String = IO.Path.GetFullPath(baseDir + "\" + relPath)
+        Dim full As String = IO.Path.GetFullPath(IO.Path.Combine(baseDir, relPath))
         Return full.StartsWith(root, StringComparison.OrdinalIgnoreCase)
     End Function
 
@@ -133,8 +144,8 @@ Module modMain
                     Dim t As FileDetails
                     t.FilePath = file.Element("path").Value
                     t.FileInfo.Attributes = CType(CInt(file.Element("info").Element("attributes").Value), IO.FileAttributes)
-                    t.FileInfo.Created = DateValue(file.Element("info").Element("created").Value)
-                    t.FileInfo.LastWrite = DateValue(file.Element("info").Element("lastwrite").Value)
+                    t.FileInfo.Created = CDate(file.Element("info").Element("created").Value)
+                    t.FileInfo.LastWrite = CDate(file.Element("info").Element("lastwrite").Value)
                     t.FileInfo.Length = CLng(file.Element("info").Element("length").Value)
                     t.FileHash = file.Element("hash").Value
                     t.FileURL = file.Element("url").Value
