@@ -123,7 +123,7 @@ Partial Public Class BNProfile
         End If
     End Sub
 
-    Private Sub BNProfile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BNProfile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         'Because of DPI scaling, MUST set the width to 0% on load, but not before
         pnlInfo.ColumnStyles(1).Width = 0
         ' Tag holds "Loading" only while this method runs and is cleared at its end.

@@ -65,4 +65,24 @@ Partial Class BNProfile
     Friend WithEvents lblSSHRLadderRatingHigh As System.Windows.Forms.Label
     Friend WithEvents lblSSHRLadderRecord As System.Windows.Forms.Label
     Friend WithEvents lblSSHRLadderDisconnects As System.Windows.Forms.Label
+
+    Private components As System.ComponentModel.IContainer
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    Private ResMan As New Resources.ResourceManager("Entelechy.BNProfile", GetType(BNProfile).Assembly)
+
 End Class

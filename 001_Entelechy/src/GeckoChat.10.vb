@@ -5,10 +5,6 @@ Imports System.Net
 Partial Public Class GeckoChat
     Inherits System.Windows.Forms.UserControl
 
-    Partial Private Class GeckoBox
-        Inherits Gecko.GeckoWebBrowser
-
-    End Class
 
     Partial Private Class URLTitleGrabber
         Implements IDisposable

@@ -285,17 +285,4 @@ Partial Public Class GeckoChat
     Public Delegate Sub UserNameClickEventHandler(ByVal sender As Object, ByVal e As NameClickEventArgs)
     Public Delegate Sub UserNameHoverEventHandler(ByVal sender As Object, ByVal e As NameClickEventArgs)
 
-    Public Event EMailChange As EMailChangeEventHandler
-    Public Event EndJoinRetry As EndJoinRetryEventHandler
-    Public Event HyperlinkClick As HyperlinkClickEventHandler
-    Public Event Loaded As LoadedEventHandler
-    ''' <summary>
-    ''' Shadows hides the inherited events by name. Code that holds this control as a Control or
-    ''' UserControl subscribes to the base events and does not receive these.
-    ''' </summary>
-    Public Shadows Event MouseUp As MouseUpEventHandler
-    Public Shadows Event MouseDown As MouseDownEventHandler
-    Public Event PassChange As PassChangeEventHandler
-    Public Event UserNameClick As UserNameClickEventHandler
-    Public Event UserNameHover As UserNameHoverEventHandler
 End Class

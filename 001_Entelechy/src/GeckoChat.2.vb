@@ -51,7 +51,7 @@ Partial Public Class GeckoChat
                                 ' prefixed "##". The first character is dropped, so "#abc" is sent
                                 ' as "abc".
                                 If Not String.IsNullOrEmpty(CType(e.Target, GeckoElement).GetAttribute("href")) AndAlso Not CType(e.Target, GeckoElement).GetAttribute("href") = "#" AndAlso Not CType(e.Target, GeckoElement).GetAttribute("href").StartsWith("##") Then
-                                    RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0)))
+                                    RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0)))
                                     Exit Sub
                                 End If
                             Else
@@ -61,9 +61,9 @@ Partial Public Class GeckoChat
                                 If Not String.IsNullOrEmpty(CType(e.Target, GeckoElement).GetAttribute("href")) AndAlso Not CType(e.Target, GeckoElement).GetAttribute("href") = "#" Then
                                     Dim strLink As String = CType(e.Target, GeckoElement).GetAttribute("href")
                                     If strLink.StartsWith("##") Then
-                                        RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(2), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0))) '   URIs that start with a double "#" are sent without both "#"
+                                        RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(2), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0))) '   URIs that start with a double "#" are sent without both "#"
                                     Else
-                                        RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0))) '   Regular URIs only have 1 "#" removed
+                                        RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0))) '   Regular URIs only have 1 "#" removed
                                     End If
                                 End If
                             End If
@@ -238,7 +238,7 @@ Partial Public Class GeckoChat
                         ' Any other name value is taken to be the user name itself and passed on
                         ' unchanged.
                         Case Else
-                            RaiseEvent UserNameClick(Me, New NameClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("name"), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0)))
+                            RaiseEvent UserNameClick(Me, New NameClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("name"), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0)))
                             Exit Sub
                     End Select
                 End If
@@ -251,11 +251,11 @@ Partial Public Class GeckoChat
                             ' Unlike URL, the mouse button is not checked, "##" links are always
                             ' ignored, and there is no Exit Sub, so MouseUp is raised too.
                             If Not String.IsNullOrEmpty(CType(e.Target.Parent, GeckoElement).GetAttribute("href")) AndAlso Not CType(e.Target.Parent, GeckoElement).GetAttribute("href") = "#" AndAlso Not CType(e.Target.Parent, GeckoElement).GetAttribute("href").StartsWith("##") Then
-                                RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target.Parent, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0)))
+                                RaiseEvent HyperlinkClick(Me, New LinkClickEventArgs(CType(e.Target.Parent, GeckoElement).GetAttribute("href").Substring(1), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0)))
                             End If
 
                         Case Else
-                            RaiseEvent UserNameClick(Me, New NameClickEventArgs(CType(e.Target.Parent, GeckoElement).GetAttribute("name"), New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0)))
+                            RaiseEvent UserNameClick(Me, New NameClickEventArgs(CType(e.Target.Parent, GeckoElement).GetAttribute("name"), New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0)))
                             Exit Sub
                     End Select
                 End If
@@ -369,7 +369,7 @@ Partial Public Class GeckoChat
         ' Raised only on paths that did not Exit Sub earlier. URL anchors, user-name anchors and
         ' YouTube clicks never reach this line. CONRET, FULL, BADPASS, THUMBURL, unnamed anchors
         ' and form inputs do.
-        RaiseEvent MouseUp(Me, New System.Windows.Forms.MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0))
+        RaiseEvent MouseUp(Me, New System.Windows.Forms.MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0))
 
     End Sub
 

@@ -3,15 +3,6 @@ Imports Gecko.DOM
 Partial Public Class GeckoChat
     Inherits UserControl
 
-    Private sTimeStampFormat As String
-    Private bTimeStampEnabled, bJoinLeave, bEmoticons As Boolean
-    Private sCSS As String
-    ''' <summary>
-    ''' Pixel slack when deciding whether the view counts as being at the bottom.
-    ''' </summary>
-    Private Const ScrollGive As Integer = 30
-    Private GoDownOnFocus As Boolean
-    Private WithEvents gwBrowse As GeckoWebBrowser
 #Region "ExtendedFunctions"
     ''' <summary>
     ''' Events may arrive off the UI thread; they are re-posted with BeginInvoke before the document

@@ -14,9 +14,6 @@ Imports Entelechy.modConstants
 Partial Public Class GeckoChat
     Inherits UserControl
 
-    Dim bRichText As Boolean
-    Dim lMaxLines As UInteger
-    Dim sLogFile As String
 
 #Region "Methods"
 

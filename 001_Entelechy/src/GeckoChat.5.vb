@@ -3,10 +3,7 @@ Imports Gecko
 Partial Public Class GeckoChat
     Inherits UserControl
 
-    Dim ResMan As Resources.ResourceManager
-    Dim SelectedUsername As String
     Private Flag As Integer
-    Friend WithEvents tmrRetry As System.Windows.Forms.Timer
 
     Public Sub AddChat(ByVal ctType As ChatType, _
                        ByVal sName As String, _

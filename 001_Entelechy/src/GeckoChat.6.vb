@@ -6,23 +6,11 @@ Partial Public Class GeckoChat
 
 #Region " Component Designer Generated Code "
 
-    Private WithEvents tmrReconnect As System.Timers.Timer
-    Private WithEvents tmrBadPass As System.Timers.Timer
 #End Region
 
 #Region " Variables "
 
-    Public Event ReconnectResult As ReconnectResultEventHandler
 
-    Dim ReconnectMessage As String
-    Dim ReconnectLeft As UShort
-
-    Dim BadPassMessage As String
-    Dim BadPassLeft As Integer
-    Dim BadPassID As Integer
-    Dim BadPassUser As String
-    Dim BadPassOldPass As String
-    Dim BadPassPass As String
 
 #End Region
 

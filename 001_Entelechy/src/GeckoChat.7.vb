@@ -4,7 +4,6 @@ Imports Gecko
 Partial Public Class GeckoChat
     Inherits UserControl
 #Region "Variables"
-    Public Event BadPassResult As BadPassResultEventHandler
 #End Region
 #Region "Browser"
     Private Sub UpdateBadPass()

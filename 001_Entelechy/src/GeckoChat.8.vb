@@ -4,7 +4,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class GeckoChat
     Inherits UserControl
 
-    Private WithEvents titleGrabber As URLTitleGrabber
 
     Public Sub ShowChangeEMail(ByVal ctType As ChatType, ByVal sName As String,
                    ByVal sMessage As String, ByVal sDefault As String)

@@ -23,8 +23,8 @@ Partial Public Class GeckoChat
     Public Event UserNameClick As UserNameClickEventHandler
     Public Event UserNameHover As UserNameHoverEventHandler
     Public Event HyperlinkClick As HyperlinkClickEventHandler
-    Public Event MouseDown As MouseDownEventHandler
-    Public Event MouseUp As MouseUpEventHandler
+    Public Shadows Event MouseDown As MouseDownEventHandler
+    Public Shadows Event MouseUp As MouseUpEventHandler
     Public Event ReconnectResult As ReconnectResultEventHandler
     Public Event BadPassResult As BadPassResultEventHandler
     Public Event EMailChange As EMailChangeEventHandler
@@ -233,7 +233,7 @@ Partial Public Class GeckoChat
         End If
         ' The coordinates are relative to the browser area. Click count is fixed at 1 and the
         ' wheel delta at 0.
-        RaiseEvent MouseDown(Me, New MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0))
+        RaiseEvent MouseDown(Me, New MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0))
     End Sub
 
     Private SelectedUsername As String
@@ -252,7 +252,7 @@ Partial Public Class GeckoChat
                         CType(e.Target, GeckoElement).SetAttribute("title", titleGrabber.GetHTMLTitle(CType(e.Target, GeckoElement).GetAttribute("href").Substring(1)))
                     End If
                 Else
-                    RaiseEvent UserNameHover(Me, New NameClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("name"), New MouseEventArgs(e.Button, 1, e.ClientX, e.ClientY, 0)))
+                    RaiseEvent UserNameHover(Me, New NameClickEventArgs(CType(e.Target, GeckoElement).GetAttribute("name"), New MouseEventArgs(CType(CInt(e.Button), MouseButtons), 1, e.ClientX, e.ClientY, 0)))
                 End If
             End If
         End If

@@ -821,4 +821,116 @@ Partial Class W3Profile
         Me.ResumeLayout(False)
 
     End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    Friend WithEvents txtAdditionalInformation As System.Windows.Forms.RichTextBox
+    Friend WithEvents lblAdditionalInformation As System.Windows.Forms.Label
+    Friend WithEvents txtHomepage As System.Windows.Forms.RichTextBox
+    Friend WithEvents lblHomepage As System.Windows.Forms.Label
+    Friend WithEvents pnlInfo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents grpWAR3Ladder As System.Windows.Forms.GroupBox
+    Friend WithEvents tabWAR3Ladder As System.Windows.Forms.TabControl
+    Friend WithEvents tabWAR3LadderPersonal As System.Windows.Forms.TabPage
+    Friend WithEvents pnlWAR3LadderPersonal As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tabWAR3LadderTeam As System.Windows.Forms.TabPage
+    Friend WithEvents tabWAR3LadderClan As System.Windows.Forms.TabPage
+    Friend WithEvents pnlWAR3LadderClan As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlProfile As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlUserInfo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblName As System.Windows.Forms.Label
+    Friend WithEvents lblJoinDate As System.Windows.Forms.Label
+    Friend WithEvents lblJoin As System.Windows.Forms.Label
+    Friend WithEvents lblClanRanking As System.Windows.Forms.Label
+    Friend WithEvents lblClanRank As System.Windows.Forms.Label
+    Friend WithEvents lblClan As System.Windows.Forms.Label
+    Friend WithEvents pctClanRank As System.Windows.Forms.PictureBox
+    Friend WithEvents pctClanInfo As System.Windows.Forms.PictureBox
+    Friend WithEvents pctWebProfile As System.Windows.Forms.PictureBox
+    Friend WithEvents grpWAR3Play As System.Windows.Forms.GroupBox
+    Friend WithEvents tabWAR3Play As System.Windows.Forms.TabControl
+    Friend WithEvents tabWAR3PlayPersonal As System.Windows.Forms.TabPage
+    Friend WithEvents pnlWAR3PlayPersonal As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblWAR3PlayPersonalTournamentLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTournamentWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTotalPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTotalLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTotalWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTotal As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalNightElfPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalNightElfLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalNightElfWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalNightElf As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalUndeadPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalUndeadWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalUndead As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalOrcPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalUndeadLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalOrcWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalOrc As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalHumanPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalOrcLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalHumanLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalHumanWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalHuman As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalRandomPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalRandomLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalRandomWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalRandom As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTournamentPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayPersonalTournament As System.Windows.Forms.Label
+    Friend WithEvents tabWAR3PlayClan As System.Windows.Forms.TabPage
+    Friend WithEvents pnlWAR3PlayClan As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblWAR3PlayClanTournamentWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTotalPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTotalLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTotalWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTotal As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanNightElfPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanNightElfLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanNightElfWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanNightElf As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanUndeadPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanUndeadWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanUndead As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanOrcPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanUndeadLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanOrcWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanOrc As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanHumanPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanOrcLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanHumanLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanHumanWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanHuman As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanRandomPercent As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanRandomLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanRandomWins As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanRandom As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTournamentLosses As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTournament As System.Windows.Forms.Label
+    Friend WithEvents lblWAR3PlayClanTournamentPercent As System.Windows.Forms.Label
+    Friend WithEvents pnlIcon As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents ttUI As System.Windows.Forms.ToolTip
+
 End Class

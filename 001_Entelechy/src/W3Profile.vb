@@ -13,7 +13,7 @@ Partial Public Class W3Profile
     Private Delegate Sub LoadAccountPacketCallback(ByVal pktRead As BNCSReader)
     Private Delegate Sub LoadClanInfoCallback(ByVal InfoStrings() As String)
 
-    Private Sub txtField_LinkClicked(ByVal sender As Object, ByVal e As LinkClickedEventArgs)
+    Private Sub txtField_LinkClicked(ByVal sender As Object, ByVal e As LinkClickedEventArgs) Handles txtHomepage.LinkClicked, txtAdditionalInformation.LinkClicked
         'Start the clicked link
         Process.Start(e.LinkText)
     End Sub
@@ -150,16 +150,16 @@ Partial Public Class W3Profile
         End If
     End Function
 
-    Private Sub pnlWAR3LadderTeamList_SizeChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub pnlWAR3LadderTeamList_SizeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles pnlWAR3LadderTeam.SizeChanged
         'Compensate for the losses in the width from the automatic scrollbar
         pnlWAR3LadderTeam.Padding = New Padding(0, 0, 1, 0)
     End Sub
 
-    Private Sub pctClanInfo_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub pctClanInfo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pctClanInfo.Click
         'Open the Clan Info page on Battle.Net
         Process.Start("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-clan-profile.aspx?Gateway=" & BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0) & "&ClanTag=" & lblClanName.Tag)
     End Sub
-    Private Sub cmdIcon_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmdIcon_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdIcon.Click
         'Show the icon selection box
         frmW3IconSelection.Tag = Me.Parent.Tag
         frmW3IconSelection.CurrentIcon = CStr(cmdIcon.Tag)
@@ -167,19 +167,19 @@ Partial Public Class W3Profile
             Dim strIconFileName As String = frmW3IconSelection.CurrentIcon
             With CType(Me.Parent.Tag, BnetClient)
                 If String.IsNullOrEmpty(strIconFileName) Then
-                    .BNCS_WARCRAFTGENERAL_Send(BNCSDefs.W3REQ.SETICON, 0%)
+                    .BNCS_WARCRAFTGENERAL_Send(WID_SETICON, 0%)
                 Else
-                    .BNCS_WARCRAFTGENERAL_Send(BNCSDefs.W3REQ.SETICON, BitConverter.ToUInt32(System.Text.Encoding.ASCII.GetBytes(StrReverse(strIconFileName)), 0))
+                    .BNCS_WARCRAFTGENERAL_Send(WID_SETICON, BitConverter.ToUInt32(System.Text.Encoding.ASCII.GetBytes(StrReverse(strIconFileName)), 0))
                 End If
             End With
         End If
     End Sub
-    Private Sub pctWebProfile_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub pctWebProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pctWebProfile.Click
         'Open the Player Web Profile page on Battle.Net
         Process.Start("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-player-profile.aspx?Gateway=" & (BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0)) & "&PlayerName=" & lblUserName.Text)
     End Sub
 
-    Private Sub pctIcon_LoadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
+    Private Sub pctIcon_LoadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs) Handles pctIcon.LoadCompleted
         'Save the image
         If e.Error Is Nothing Then
             If pctIcon.Tag IsNot Nothing Then

@@ -1,7 +1,11 @@
-Imports BnetClient
+Imports Entelechy.BnetClient
 
 Partial Public Class frmAccountOptions
     Inherits System.Windows.Forms.Form
+
+    Private Profiles() As BnetClient.cConfig
+    Private SaveValues As Boolean
+    Private ez As Integer
 
     ''' <summary>
     ''' Loads the keys.
@@ -139,7 +143,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub frmAccountOptions_FormClosing(sender As System.Object, e As FormClosingEventArgs)
+    Private Sub frmAccountOptions_FormClosing(sender As System.Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         ' Keeps the dialog size so Load can restore it the next time the dialog opens.
         My.Settings.Options_Size = Me.Size
@@ -187,7 +191,7 @@ Partial Public Class frmAccountOptions
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-    Public Sub frmAccountOptions_Load(sender As System.Object, e As System.EventArgs)
+    Public Sub frmAccountOptions_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         LoadGateways(False, False)
 
@@ -388,13 +392,13 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub txtHomeChannel_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub txtHomeChannel_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtHomeChannel.TextChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Account.HomeChannel = txtHomeChannel.Text
 
     End Sub
 
-    Private Sub cmbServer_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbServer_TextChanged(sender As System.Object, e As System.EventArgs) Handles cmbServer.TextChanged
 
         If SaveValues Then
             ' Stores the gateway entry whose display name matches the text. For Battle.net 2.0, or
@@ -489,7 +493,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmbEXPKey_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cmbEXPKey_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles cmbEXPKey.KeyDown
 
         If e.Control And e.KeyCode = Keys.C Then
             e.Handled = True
@@ -498,7 +502,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmbEXPKey_KeyUp(sender As System.Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cmbEXPKey_KeyUp(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles cmbEXPKey.KeyUp
 
         If e.Control And e.KeyCode = Keys.C Then
             Clipboard.SetText(cmbEXPKey.Text)
@@ -508,7 +512,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmbEXPKey_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbEXPKey_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbEXPKey.SelectedIndexChanged
 
         If SaveValues Then
 
@@ -531,7 +535,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmdNewExp_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdNewExp_Click(sender As System.Object, e As System.EventArgs) Handles cmdNewExp.Click
 
         Dim Prod As GameType = Profiles(cmbProfile.SelectedIndex).Account.Client.Product
         ' For WarCraft III, expansion keys are stored and created under W3XP, not WAR3.
@@ -563,7 +567,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmdDelExp_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdDelExp_Click(sender As System.Object, e As System.EventArgs) Handles cmdDelExp.Click
 
         Dim Prod As GameType = Profiles(cmbProfile.SelectedIndex).Account.Client.Product
         If Profiles(cmbProfile.SelectedIndex).Account.Client.Product = GameType.WAR3 Then Prod = GameType.W3XP
@@ -591,7 +595,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub optIdle_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub optIdle_Click(sender As System.Object, e As System.EventArgs) Handles optIdleText.Click, optIdleSong.Click, optIdleVer.Click, optIdleUptime.Click
 
         ' The options are cleared and the clicked one is set by hand, so exactly one option stays
         ' checked. The sender is accessed late-bound.
@@ -672,7 +676,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub chkEmoticons_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkEmoticons_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkEmoticons.CheckedChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Display.Emoticons = chkEmoticons.Checked
 
@@ -704,13 +708,13 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub chkAutoConnect_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkAutoConnect_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkAutoConnect.CheckedChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).AutoConnect = chkAutoConnect.Checked
 
     End Sub
 
-    Private Sub chkAds_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkAds_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkAds.CheckedChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Display.GetAds = chkAds.Checked
 
@@ -729,13 +733,13 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub txtPing_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub txtPing_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtPing.ValueChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).PingSpoof = CUInt(txtPing.Value)
 
     End Sub
 
-    Private Sub chkReconnect_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkReconnect_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkReconnect.CheckedChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).AutoReconnect = chkReconnect.Checked
 
@@ -761,7 +765,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub cmbDefaultReconnect_ValueChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbDefaultReconnect_ValueChanged(sender As System.Object, e As System.EventArgs) Handles cmbDefaultReconnect.ValueChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).DefaultReconnect = CUInt(cmbDefaultReconnect.Value)
 
@@ -779,7 +783,7 @@ Partial Public Class frmAccountOptions
 
     End Sub
 
-    Private Sub chkProxy_CheckedChanged(sender As Object, e As System.EventArgs)
+    Private Sub chkProxy_CheckedChanged(sender As Object, e As System.EventArgs) Handles chkProxy.CheckedChanged
 
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Use = chkProxy.Checked
 

@@ -141,7 +141,7 @@ Partial Public Class frmAccountOptions
     ''' Turning idle on restores each control from the current option states instead of enabling
     ''' everything.
     ''' </summary>
-    Private Sub chkIdle_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkIdle_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIdle.CheckedChanged
         If chkIdle.Checked Then
             chkIdleSongChange.Enabled = True
             ' The interval controls stay disabled while idle-on-song-change is checked.
@@ -194,7 +194,7 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub txtIdleText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtIdleText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtIdleText.TextChanged
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Idle.IdleText = txtIdleText.Text
     End Sub
 
@@ -203,7 +203,7 @@ Partial Public Class frmAccountOptions
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Idle.IdleTime = CUShort(cmbIdleTime.Value)
     End Sub
 
-    Private Sub cmdPassToggle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdPassToggle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPassToggle.Click
         Me.txtPassword.UseSystemPasswordChar = Not Me.txtPassword.UseSystemPasswordChar
     End Sub
 
@@ -211,7 +211,7 @@ Partial Public Class frmAccountOptions
     ''' Each preview label is built in its own Try, so one failure shows "&lt;Error&gt;" on that
     ''' label only.
     ''' </summary>
-    Private Sub tmrIdleExample_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrIdleExample_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrIdleExample.Tick
         Try
             Me.lblIdleVer.Text = ResString(My.Resources.ACCOUNTOPTIONS_IDLE_VER, txtAccount.Text, Version)
         Catch ex As Exception
@@ -293,7 +293,7 @@ Partial Public Class frmAccountOptions
         End Try
     End Sub
 
-    Private Sub txtProfile_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtProfile_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtProfile.TextChanged
         If SaveValues Then
             Profiles(cmbProfile.SelectedIndex).Account.ProfileName = txtProfile.Text
             ' cmbProfile.Tag holds a marker only while the list item is rewritten and is cleared
@@ -304,7 +304,7 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub chkProfileName_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkProfileName_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkProfileName.CheckedChanged
         If chkProfileName.Checked Then
             Me.txtProfile.Enabled = False
             ' BN2 products use only the first two characters of Server, which must therefore be at
@@ -327,15 +327,15 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub cmbProxyPort_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs)
+    Private Sub cmbProxyPort_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles cmbProxyPort.Scroll
         ' CUShort throws unless the port is between 0 and 65535.
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Port = CUShort(cmbProxyPort.Value)
     End Sub
-    Private Sub cmbProxyPort_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbProxyPort_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbProxyPort.ValueChanged
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Port = CUShort(cmbProxyPort.Value)
     End Sub
 
-    Private Sub optHTTP_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optHTTP_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optHTTP.CheckedChanged
         If optHTTP.Checked Then
             If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Ver = BnetClient.ProxyType.HTTP
             lblProxyUser.Enabled = False
@@ -345,7 +345,7 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub optSOCKS4_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optSOCKS4_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optSOCKS4.CheckedChanged
         If optSOCKS4.Checked Then
             If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Ver = BnetClient.ProxyType.SOCKS4
             lblProxyUser.Enabled = False
@@ -355,7 +355,7 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub optSOCKS5_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optSOCKS5_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optSOCKS5.CheckedChanged
         If optSOCKS5.Checked Then
             ' Only SOCKS5 enables the proxy user name and password.
             If SaveValues AndAlso optSOCKS5.Checked Then Profiles(cmbProfile.SelectedIndex).Proxy.Ver = BnetClient.ProxyType.SOCKS5
@@ -366,18 +366,18 @@ Partial Public Class frmAccountOptions
         End If
     End Sub
 
-    Private Sub txtProxyUser_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtProxyUser_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtProxyUser.TextChanged
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.User = txtProxyUser.Text
     End Sub
 
-    Private Sub txtProxyPass_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtProxyPass_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtProxyPass.TextChanged
         If SaveValues Then Profiles(cmbProfile.SelectedIndex).Proxy.Pass = txtProxyPass.Text
     End Sub
 
     ''' <summary>
     ''' Unlike the other handlers, the control enabling here also depends on SaveValues.
     ''' </summary>
-    Private Sub chkEXPKey_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkEXPKey_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkEXPKey.CheckedChanged
         If SaveValues Then
             If chkEXPKey.Checked Then
                 Me.cmbEXPKey.Enabled = True

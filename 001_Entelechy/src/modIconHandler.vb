@@ -234,7 +234,7 @@ Public Module modIconHandler
         For n As Integer = 0 To icons.Length - 1
             Dim icon = icons(n)
             If icon IsNot Nothing Then
-                icon.Image.Save(Icons_Temp & FileName & "\" & CStr(n) & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                SavePng(icon.Image, Icons_Temp & FileName & "\" & CStr(n) & ".png")
             End If
         Next
     End Sub
@@ -248,7 +248,7 @@ Public Module modIconHandler
         For n As Integer = 0 To icons.Length - 1
             Dim icon = icons(n)
             If icon IsNot Nothing Then
-                icon.Image.Save(Icons_Temp & "Full\" & FileName & "\" & CStr(n) & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                SavePng(icon.Image, Icons_Temp & "Full\" & FileName & "\" & CStr(n) & ".png")
             End If
         Next
     End Sub
@@ -258,13 +258,12 @@ Public Module modIconHandler
         If My.Computer.FileSystem.DirectoryExists(Icons_Temp & "Full\" & FileName) = False Then My.Computer.FileSystem.CreateDirectory(Icons_Temp & "Full\" & FileName)
         ' The bitmap resource is rewritten to the store on every rebuild, with no length check,
         ' because the parser reads from that file.
-        Resource.Save(Icons_Store & FileName & ".png", System.Drawing.Imaging.ImageFormat.Png)
-
+        SavePng(Resource, Icons_Store & FileName & ".png")
         Dim icons = New LargePngFileParser(Icons_Store & FileName & ".png").AllIcons
         For n As Integer = 0 To icons.Length - 1
             Dim icon = icons(n)
             If icon IsNot Nothing Then
-                icon.Save(Icons_Temp & "Full\" & FileName & "\" & CStr(n) & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                SavePng(icon, Icons_Temp & "Full\" & FileName & "\" & CStr(n) & ".png")
             End If
         Next
     End Sub
@@ -286,11 +285,11 @@ Public Module modIconHandler
                     ' Existing PNGs are never overwritten. A changed .bni refreshes only files
                     ' that have been deleted.
                     If My.Computer.FileSystem.FileExists(Icons_Temp & FileName & "\" & i.SoftwareProductCodes(0) & ".png") = False Then
-                        i.Image.Save(Icons_Temp & FileName & "\" & i.SoftwareProductCodes(0) & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                        SavePng(i.Image, Icons_Temp & FileName & "\" & i.SoftwareProductCodes(0) & ".png")
                     End If
                 Else
                     If My.Computer.FileSystem.FileExists(Icons_Temp & FileName & "\FLAG_" & Hex(i.UserFlags) & ".png") = False Then
-                        i.Image.Save(Icons_Temp & FileName & "\FLAG_" & Hex(i.UserFlags) & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                        SavePng(i.Image, Icons_Temp & FileName & "\FLAG_" & Hex(i.UserFlags) & ".png")
                     End If
                 End If
             Next
@@ -336,8 +335,7 @@ Public Module modIconHandler
                         'Never upscale icons, just crop the large ones (it's the only way it works, trust me :P)
                         graph.DrawImage(tmpImg, 0, CSng(-Math.Floor(tmpImgbmp.Height / tmpImgbmp.Width * tmpImg.Height / 4)), tmpImgbmp.Width, tmpImgbmp.Width)
                     End Using
-                    tmpImgbmp.Save(tmpSaveLoc, System.Drawing.Imaging.ImageFormat.Png)
-
+                    SavePng(tmpImgbmp, tmpSaveLoc)
                     Dim tmpImgbmpL As New Bitmap(64, 38)
                     ' Large crop: the image is drawn at 64x64 and shifted up by Floor(38 / 64 * 64
                     ' / 4) + 4 = 13 pixels, so rows 13 to 50 fill the 64x38 bitmap.
@@ -347,9 +345,9 @@ Public Module modIconHandler
                         graphL.DrawImage(tmpImg, 0, CSng(-(Math.Floor(tmpImgbmpL.Height / tmpImgbmpL.Width * tmpImg.Height / 4) + 4)), tmpImgbmpL.Width, tmpImgbmpL.Width)
                     End Using
 
-                    tmpImgbmpL.Save(tmpSaveLocL, System.Drawing.Imaging.ImageFormat.Png)
+                    SavePng(tmpImgbmpL, tmpSaveLocL)
                 Else
-                    tmpImg.Save(tmpSaveLoc, System.Drawing.Imaging.ImageFormat.Png)
+                    SavePng(tmpImg, tmpSaveLoc)
                 End If
             ElseIf sPart.Substring(sPart.Length - 3) = "txt" Then
                 ' Text entries are written beside the PNGs. These are the iconindex files that
@@ -474,5 +472,45 @@ Public Module modIconHandler
         Return New Bitmap(1, 1)
     End Function
 #End Region
+
+    ''' <summary>
+    ''' Saves an image as PNG through a managed stream, so the path is mapped like every other file
+    ''' access (Image.Save hands the path to the native library).
+    ''' </summary>
+    Private Sub SavePng(ByVal Picture As Image, ByVal FileName As String)
+        Using stream As IO.FileStream = IO.File.Create(FileName)
+            Picture.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The display name of a WAR3/W3XP icon code, from iconnames.txt, which SaveBLP extracts into
+    ''' Icons_Temp\WAR3\ (lines "WAR3_code=name" and "W3XP_code=name"). Gives the code itself when
+    ''' no name is listed, and "" for an empty code.
+    ''' </summary>
+    Public Function GetW3IcoName(ByVal bEXP As Boolean, ByVal Icon As String) As String
+        If String.IsNullOrEmpty(Icon) Then Return String.Empty
+        Dim key As String = If(bEXP, "W3XP_", "WAR3_") & Icon & "="
+        If My.Computer.FileSystem.FileExists(Icons_Temp & "WAR3\iconnames.txt") Then
+            For Each line As String In Split(My.Computer.FileSystem.ReadAllText(Icons_Temp & "WAR3\iconnames.txt"), vbCrLf)
+                If line.StartsWith(key, StringComparison.OrdinalIgnoreCase) Then Return line.Substring(key.Length)
+            Next
+        End If
+        Return Icon
+    End Function
+
+    ''' <summary>
+    ''' The small (28x14, Icons_Temp\WAR3\) or large (64x38, Icons_Temp\Full\WAR3\) image of a
+    ''' WAR3/W3XP icon code, as SaveBLP saved it. A blank image of that size when there is none.
+    ''' </summary>
+    Public Function GetW3IcoIcon(ByVal bEXP As Boolean, ByVal Icon As String, ByVal Large As Boolean) As Image
+        Dim file As String = Icons_Temp & If(Large, "Full\WAR3\", "WAR3\") & If(bEXP, "W3XP_", "WAR3_") & Icon & ".blp.png"
+        If Not String.IsNullOrEmpty(Icon) AndAlso My.Computer.FileSystem.FileExists(file) Then
+            Using stream As New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(file)), picture As New Bitmap(stream)
+                Return New Bitmap(picture)
+            End Using
+        End If
+        Return If(Large, New Bitmap(64, 38), New Bitmap(28, 14))
+    End Function
 
 End Module

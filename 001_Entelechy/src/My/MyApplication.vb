@@ -77,7 +77,7 @@ Namespace My
             ErrorText.Text = "Error: " & e.Exception.Message
             If Not String.IsNullOrEmpty(e.Exception.StackTrace) Then
                 ' Keeps only the first line of the stack trace, up to the first carriage return.
-                ErrorText.Text &= vbCrLf & e.Exception.StackTrace.Substring(0, e.Exception.StackTrace.IndexOf(vbCr))
+                ErrorText.Text &= vbCrLf & e.Exception.StackTrace.Split(New Char() {ControlChars.Cr, ControlChars.Lf})(0)
             ElseIf Not String.IsNullOrEmpty(e.Exception.Source) Then
                 ErrorText.Text &= vbCrLf & " @ " & e.Exception.Source
                 If Not e.Exception.TargetSite Is Nothing Then
@@ -168,7 +168,7 @@ Namespace My
                         HelpUrl &= "%2526summary=" & DoubleEncode(nsum)
                         Dim HelpDesc As String = e.Exception.Message
                         If Not String.IsNullOrEmpty(e.Exception.StackTrace) Then
-                            HelpDesc &= vbCrLf & e.Exception.StackTrace.Substring(0, e.Exception.StackTrace.IndexOf(vbCr))
+                            HelpDesc &= vbCrLf & e.Exception.StackTrace.Split(New Char() {ControlChars.Cr, ControlChars.Lf})(0)
                         ElseIf Not String.IsNullOrEmpty(e.Exception.Source) Then
                             HelpDesc &= vbCrLf & " @ " & e.Exception.Source
                             If Not e.Exception.TargetSite Is Nothing Then

@@ -1,0 +1,4 @@
+Public Class frmAbout
+    Inherits Form
+
+End Class

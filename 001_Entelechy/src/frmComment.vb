@@ -1,0 +1,4 @@
+Public Class frmComment
+    Inherits Form
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmHistory
+    Inherits Form
+
+End Class

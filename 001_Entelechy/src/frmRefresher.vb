@@ -1,0 +1,4 @@
+Public Class frmRefresher
+    Inherits Form
+
+End Class
