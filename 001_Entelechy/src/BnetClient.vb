@@ -214,26 +214,6 @@ Public Class BnetClient
         End Get
     End Property
 
-    Public Sub BNCS_Connect()
-    End Sub
-
-    Public Sub BNCS_Disconnect(ByVal Reconnect As Boolean)
-    End Sub
-
-    Public Sub Terminate()
-        BNCS_Disconnect(False)
-    End Sub
-
-    Public Sub SendMessage(ByVal Text As String)
-    End Sub
-
-    Public Sub ReadMessages()
-    End Sub
-
-    Public Function IsFriend(ByVal Account As String) As Boolean
-        Return False
-    End Function
-
     Public Sub GetUIProfile(ByVal Username As String, Optional ByVal Container As Object = Nothing)
     End Sub
 
@@ -248,6 +228,32 @@ Public Class BnetClient
 
     ''' <summary>Applies the colours and font of the chat sheet's body to the send box, the user list and the client.</summary>
     Public Sub ParseCSS()
+        Dim CSS As New clsCSS(If(String.IsNullOrEmpty(_Config.Display.UI.CustomCSS), DefaultCSS, _Config.Display.UI.CustomCSS))
+        Dim Body As clsCSS.ElementList.Element = CSS.Elements.Find("body")
+        If String.IsNullOrEmpty(Body.Name) Then Exit Sub
+        Dim Back As Color = ColorStrToColor(Body.Styles.Find("background-color").Value)
+        Dim Fore As Color = ColorStrToColor(Body.Styles.Find("color").Value)
+        If Not Back.IsEmpty Then
+            Back = Color.FromArgb(255, Back)
+            txtSend.BackColor = Back
+            lvUsers.BackColor = Back
+            BackColor = Back
+        End If
+        If Not Fore.IsEmpty Then
+            Fore = Color.FromArgb(255, Fore)
+            txtSend.ForeColor = Fore
+            lvUsers.ForeColor = Fore
+        End If
+        Dim Family As String = Body.Styles.Find("font-family").Value
+        Dim Size As String = Body.Styles.Find("font-size").Value
+        If Not String.IsNullOrEmpty(Family) OrElse Not String.IsNullOrEmpty(Size) Then
+            Dim em As Single = txtSend.Font.SizeInPoints
+            Dim m = System.Text.RegularExpressions.Regex.Match(If(Size, String.Empty), "^([\d.]+)\s*(pt|px)?$")
+            If m.Success Then em = CSng(Double.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture) * If(m.Groups(2).Value = "px", 0.75, 1))
+            Dim f As New Font(If(String.IsNullOrEmpty(Family), txtSend.Font.FontFamily.Name, Family.Split(","c)(0).Trim(""""c, "'"c, " "c)), em)
+            txtSend.Font = f
+            lvUsers.Font = f
+        End If
     End Sub
 
 End Class

@@ -220,8 +220,8 @@ Partial Public Class GeckoChat
             If Me.Parent.Parent IsNot Nothing Then
                 If Me.Parent.Parent.Parent IsNot Nothing Then
                     If Me.Parent.Parent.Parent.Parent IsNot Nothing Then
-                        ' The client form sits four levels up and is matched by its name "BNUI".
-                        If Me.Parent.Parent.Parent.Parent.Name = "BNUI" Then CType(Me.Parent.Parent.Parent.Parent, BnetClient).ParseCSS()
+                        ' The client control sits four levels up and is matched by its name "BnetClient".
+                        If Me.Parent.Parent.Parent.Parent.Name = "BnetClient" Then CType(Me.Parent.Parent.Parent.Parent, BnetClient).ParseCSS()
                     End If
                 End If
             End If

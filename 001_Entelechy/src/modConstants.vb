@@ -399,7 +399,7 @@ Public Module modConstants
     Private mStore As String = String.Empty
 
     Public Const LATIN_1 As Integer = 28591 'ISO-8859-1
-    Public Const UTF_8 As Integer = 949
+    Public Const UTF_8 As Integer = 65001
 
     ''' <summary>
     ''' The chat view's sheet. The vendor-prefixed -moz- properties target the embedded Gecko

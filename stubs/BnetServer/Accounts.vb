@@ -1,0 +1,119 @@
+' Stand-in for the Battle.net chat server: its account database, as a plain text file with one line
+' per account: name, a tab, and the 40 hex digits of XSHA.HashPassword(password) (the client lower-cases
+' the password and hashes its Latin-1 bytes with the broken SHA-1). Names are matched case-insensitively.
+
+''' <summary>
+''' The accounts, loaded from the file at start and written back on every change. Thread-safe.
+''' </summary>
+Public Class AccountStore
+    Public Const CREATE_OK As UInteger = 0
+    Public Const CREATE_BADCHARS As UInteger = 2
+    Public Const CREATE_EXISTS As UInteger = 4
+    Public Const CREATE_TOOSHORT As UInteger = 6
+
+    Private Const NameChars As String = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789-_.[]"
+
+    Private ReadOnly m_Path As String
+    Private ReadOnly m_Lock As New Object
+    ' Account name as created -> password hash (20 bytes).
+    Private ReadOnly m_Hashes As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
+    Private ReadOnly m_Names As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+    Public Sub New(ByVal Path As String)
+        m_Path = Path
+        If Not File.Exists(Path) Then Exit Sub
+        For Each line As String In File.ReadAllLines(Path)
+            Dim parts As String() = line.Trim.Split(ControlChars.Tab)
+            If parts.Length < 2 OrElse parts(0).Length = 0 Then Continue For
+            Dim hash As Byte() = FromHex(parts(1).Trim)
+            If hash Is Nothing Then Continue For
+            m_Hashes(parts(0)) = hash
+            m_Names(parts(0)) = parts(0)
+        Next
+    End Sub
+
+    Public ReadOnly Property Count As Integer
+        Get
+            SyncLock m_Lock
+                Return m_Hashes.Count
+            End SyncLock
+        End Get
+    End Property
+
+    ''' <summary>The account's name as it was created, or Nothing when there is no such account.</summary>
+    Public Function Find(ByVal Name As String) As String
+        SyncLock m_Lock
+            If m_Names.ContainsKey(Name) Then Return m_Names(Name)
+            Return Nothing
+        End SyncLock
+    End Function
+
+    ''' <summary>The stored password hash, or Nothing when there is no such account.</summary>
+    Public Function GetHash(ByVal Name As String) As Byte()
+        SyncLock m_Lock
+            If m_Hashes.ContainsKey(Name) Then Return m_Hashes(Name)
+            Return Nothing
+        End SyncLock
+    End Function
+
+    ''' <summary>0 when the name may be used; else the 0x3D status: 6 too short, 2 bad characters.</summary>
+    Public Shared Function CheckName(ByVal Name As String) As UInteger
+        If Name.Length < 2 Then Return CREATE_TOOSHORT
+        For Each c As Char In Name
+            If NameChars.IndexOf(c) < 0 Then Return CREATE_BADCHARS
+        Next
+        Return CREATE_OK
+    End Function
+
+    ''' <summary>Creates the account and appends it to the file. Returns the 0x3D status.</summary>
+    Public Function Create(ByVal Name As String, ByVal PasswordHash As Byte()) As UInteger
+        Dim status As UInteger = CheckName(Name)
+        If status <> CREATE_OK Then Return status
+        SyncLock m_Lock
+            If m_Hashes.ContainsKey(Name) Then Return CREATE_EXISTS
+            m_Hashes(Name) = PasswordHash
+            m_Names(Name) = Name
+            File.AppendAllText(m_Path, Name & ControlChars.Tab & ToHex(PasswordHash) & ControlChars.Lf)
+        End SyncLock
+        Return CREATE_OK
+    End Function
+
+    ''' <summary>Replaces the password hash of an existing account and rewrites the file.</summary>
+    Public Function SetHash(ByVal Name As String, ByVal PasswordHash As Byte()) As Boolean
+        SyncLock m_Lock
+            If Not m_Hashes.ContainsKey(Name) Then Return False
+            m_Hashes(Name) = PasswordHash
+            Dim sb As New StringBuilder
+            For Each k As String In m_Hashes.Keys
+                sb.Append(m_Names(k)).Append(ControlChars.Tab).Append(ToHex(m_Hashes(k))).Append(ControlChars.Lf)
+            Next
+            File.WriteAllText(m_Path, sb.ToString)
+        End SyncLock
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' What the client sends in 0x3A and 0x31: XSHA.DoubleHashPassword(password, client token, server
+    ''' token), which is the broken SHA-1 of the two tokens (little-endian) followed by the password hash.
+    ''' </summary>
+    Public Shared Function DoubleHash(ByVal ClientToken As UInteger, ByVal ServerToken As UInteger, ByVal PasswordHash As Byte()) As Byte()
+        Dim data(27) As Byte
+        Buffer.BlockCopy(BitConverter.GetBytes(ClientToken), 0, data, 0, 4)
+        Buffer.BlockCopy(BitConverter.GetBytes(ServerToken), 0, data, 4, 4)
+        Buffer.BlockCopy(PasswordHash, 0, data, 8, 20)
+        Return XSHA.CalculateHash(data)
+    End Function
+
+    Public Shared Function ToHex(ByVal data As Byte()) As String
+        Return BitConverter.ToString(data).Replace("-", "").ToLowerInvariant
+    End Function
+
+    Public Shared Function FromHex(ByVal hex As String) As Byte()
+        If hex.Length <> 40 Then Return Nothing
+        Dim result(19) As Byte
+        For i As Integer = 0 To 19
+            If Not Byte.TryParse(hex.Substring(i * 2, 2), Globalization.NumberStyles.HexNumber, Nothing, result(i)) Then Return Nothing
+        Next
+        Return result
+    End Function
+End Class
