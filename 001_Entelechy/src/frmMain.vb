@@ -46,6 +46,8 @@ Public Class frmMain
         End If
     End Sub
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Application.Exit below closes this form again; that inner close has nothing left to do.
+        If e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         Try
             If Me.Tag = "LOADED" Then SaveAllSettings(True)
             tmrMouse.Enabled = False

@@ -37,3 +37,6 @@ Imports System.Runtime.InteropServices
 ' version against the update list.
 <Assembly: AssemblyVersion("1.0.0.0")>
 <Assembly: AssemblyFileVersion("1.0.0.0")>
+
+' The tests drive the program's forms and modules as the program itself does.
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("Entelechy.Tests")>
