@@ -144,11 +144,11 @@ Partial Public Class BNProfile
             tbsRecord.ItemSize = New Size(35, 20) 'Change tab size if using images
             ' Image indices 0 to 4 follow this add order, and the ImageIndex values below depend
             ' on it.
-            imlProducts.Images.Add(Image.FromFile(Icons_Temp & "\icons\STAR.png"))
-            imlProducts.Images.Add(Image.FromFile(Icons_Temp & "\icons\SEXP.png"))
-            imlProducts.Images.Add(Image.FromFile(Icons_Temp & "\icons\JSTR.png"))
-            imlProducts.Images.Add(Image.FromFile(Icons_Temp & "\icons\SSHR.png"))
-            imlProducts.Images.Add(Image.FromFile(Icons_Temp & "\icons\W2BN.png"))
+            imlProducts.Images.Add(Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\STAR.png"))))
+            imlProducts.Images.Add(Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\SEXP.png"))))
+            imlProducts.Images.Add(Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\JSTR.png"))))
+            imlProducts.Images.Add(Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\SSHR.png"))))
+            imlProducts.Images.Add(Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\W2BN.png"))))
             tabSTAR.ImageIndex = 0 : tabSTAR.Text = String.Empty
             tabSEXP.ImageIndex = 1 : tabSEXP.Text = String.Empty
             tabJSTR.ImageIndex = 2 : tabJSTR.Text = String.Empty

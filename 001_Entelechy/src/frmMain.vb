@@ -61,7 +61,7 @@ Public Class frmMain
     Private Sub SaveAllSettings(Optional ByVal bClose As Boolean = False)
         Try
             'Create a backup first.
-            If My.Computer.FileSystem.FileExists(AppData & "\Settings.xml") Then My.Computer.FileSystem.CopyFile(AppData & "\Settings.xml", AppData & "\Settings.bak")
+            If My.Computer.FileSystem.FileExists(AppData & "\Settings.xml") Then My.Computer.FileSystem.CopyFile(AppData & "\Settings.xml", AppData & "\Settings.bak", True)
             ClearSettings()
             For kmi As Integer = 0 To tbsProfiles.TabPages.Count - 1
                 Dim kmgui As BnetClient = tbsProfiles.TabPages(kmi).Tag
@@ -457,7 +457,7 @@ Public Class frmMain
             End If
             Application.DoEvents()
         Next
-        For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
+        For i As Integer = tbsProfiles.TabPages.Count - 1 To 0 Step -1
             If UBound(cfgProfiles) < i Then
                 ' this tB is now GONE
                 RemoveProfile(i)
