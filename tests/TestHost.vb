@@ -40,7 +40,7 @@ Friend Module TestHost
 
     ''' <summary>The text of the chat view's document (all its rows).</summary>
     Function ChatText(ByVal Chat As Entelechy.GeckoChat) As String
-        Dim browser = GetType(Entelechy.GeckoChat).GetField("gwBrowse", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Chat)
+        Dim browser = GetType(Entelechy.GeckoChat).GetField("_gwBrowse", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Chat)
         If browser Is Nothing OrElse browser.Document Is Nothing OrElse browser.Document.Body Is Nothing Then Return String.Empty
         Return browser.Document.Body.TextContent
     End Function

@@ -289,7 +289,7 @@ Partial Public Class BnetClient
         For Each Token As String In Formula.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             If Token.Length > 2 AndAlso Token(1) = "="c AndAlso Char.IsDigit(Token(2)) Then
                 v(Token(0)) = UInteger.Parse(Token.Substring(2))
-            ElseIf Token.Length = 7 AndAlso Token(1) = "="c Then
+            ElseIf Token.Length = 5 AndAlso Token(1) = "="c Then
                 Ops.Add(Token)
             End If
         Next

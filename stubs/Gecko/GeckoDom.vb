@@ -51,6 +51,8 @@ Namespace Gecko
 
         ''' <summary>Has the browser showing this node's document repaint it (there is no renderer; the control paints the page).</summary>
         Friend Sub Changed()
+            ' A node outside the page (a clone, a new element not yet appended) changes nothing shown.
+            If m_Node.Owner IsNot Nothing AndAlso Not m_Node.Owner.Contains(m_Node) Then Return
             Dim document As GeckoDocument = TryCast(Wrap(If(m_Node.Owner, m_Node)), GeckoDocument)
             If document IsNot Nothing AndAlso document.Browser IsNot Nothing Then document.Browser.PageChanged(document)
         End Sub
