@@ -538,6 +538,8 @@ Partial Public Class BnetClient
         Send(j)
         Send(New BNCSPacket(BNCS_FRIENDSLIST))
         tmrKeepAlive.Start()
+        tmrIdle.Start()
+        LastIdle = Now
     End Sub
 
 #End Region
@@ -714,6 +716,7 @@ Partial Public Class BnetClient
             Item.SubItems.Add(String.Empty)
         End If
         Item.SubItems(1).Text = If(Ping = UInteger.MaxValue, "-1", Ping.ToString)
+        If User = BNetData.UniqueName Then LastPing = Ping
         If Not String.IsNullOrEmpty(StatString) Then Item.Tag = StatString
         Dim Icon As String = If((Flags And (UserFlags.BlizzardRepresentative Or UserFlags.ChannelOperator Or UserFlags.Speaker Or UserFlags.Administrator Or UserFlags.Squelched)) <> 0,
                                 "FLAG_" & Hex(Flags And (UserFlags.BlizzardRepresentative Or UserFlags.ChannelOperator Or UserFlags.Speaker Or UserFlags.Administrator Or UserFlags.Squelched)),
@@ -805,6 +808,74 @@ Partial Public Class BnetClient
             e.SuppressKeyPress = True
             SendMessage(txtSend.Text)
             txtSend.Clear()
+        End If
+    End Sub
+
+#End Region
+
+#Region "Idle and away"
+
+    Private WithEvents tmrIdle As New Windows.Forms.Timer With {.Interval = 1000}
+    Private LastTyped As Date = Now
+    Private LastIdle As Date = Now
+    Private LastSong As String = String.Empty
+    Private IsAway As Boolean
+    Private LastPing As UInteger
+
+    ''' <summary>
+    ''' Each second while in chat: away after Config.AutoAway minutes without typing (back on the next line typed), and
+    ''' the idle message every Idle.IdleTime minutes, or on a song change when Idle.IdleOnSong is set.
+    ''' </summary>
+    Private Sub tmrIdle_Tick(sender As Object, e As EventArgs) Handles tmrIdle.Tick
+        If Not IsOnline Then Exit Sub
+        If _Config.AutoAway > 0 AndAlso Not IsAway AndAlso (Now - LastTyped).TotalMinutes >= _Config.AutoAway Then
+            IsAway = True
+            SendQueue.Enqueue("/away")
+            If _Config.Display.PubAway Then SendQueue.Enqueue("/me is away.")
+            tmrSend.Start()
+        End If
+        If Not _Config.Idle.IdleOn OrElse String.IsNullOrEmpty(_Config.Idle.IdleText) Then Exit Sub
+        If _Config.Idle.IdleOnSong Then
+            Dim Song As String = If(MPControls Is Nothing, String.Empty, MPControls.GetSong)
+            If Song.Length = 0 OrElse Song = LastSong Then Exit Sub
+            LastSong = Song
+        ElseIf (Now - LastIdle).TotalMinutes < Math.Max(_Config.Idle.IdleTime, 1US) Then
+            Exit Sub
+        End If
+        LastIdle = Now
+        SendMessage(IdleText())
+    End Sub
+
+    ''' <summary>The idle message with its placeholders filled in.</summary>
+    Private Function IdleText() As String
+        Dim Quote As String = My.Resources.ERR_QUOTES_NONE
+        If My.Computer.FileSystem.FileExists(AppData & "\Quotes.txt") Then
+            Dim Quotes() As String = Split(My.Computer.FileSystem.ReadAllText(AppData & "\Quotes.txt"), vbCrLf)
+            Quote = Quotes(CInt(Int(Rnd() * Quotes.Length)))
+        End If
+        Dim t As String = _Config.Idle.IdleText
+        t = Replace(t, "%1", _Config.Account.Username)
+        t = Replace(t, "%a", If(IsAway, "away", My.Resources.INFO_AWAY_AVAILABLE))
+        t = Replace(t, "%b", ConvertTime(CULng(Math.Max(Environment.TickCount - StartTime, 0)), True))
+        t = Replace(t, "%c", _Config.Account.HomeChannel)
+        t = Replace(t, "%d", Now.Month & "/" & Now.Day & "/" & Now.Year)
+        t = Replace(t, "%l", ConvertTime(CULng(Math.Max((Now - LastTyped).TotalMilliseconds, 0)), True))
+        t = Replace(t, "%o", ConvertTime(CULng(Math.Max(Environment.TickCount - ConnectedAt, 0)), True))
+        t = Replace(t, "%p", LastPing & "ms")
+        t = Replace(t, "%q", Quote)
+        t = Replace(t, "%s", If(MPControls Is Nothing, String.Empty, MPControls.GetSong))
+        t = Replace(t, "%t", TimeOfDay.ToString(_Config.Display.TimeStamp))
+        t = Replace(t, "%u", ConvertTime(CULng(Environment.TickCount And Integer.MaxValue), True))
+        t = Replace(t, "%v", "Entelechy " & Version)
+        Return t
+    End Function
+
+    Private Sub txtSend_TextChanged(sender As Object, e As EventArgs) Handles txtSend.TextChanged
+        LastTyped = Now
+        If IsAway Then
+            IsAway = False
+            SendQueue.Enqueue("/away")
+            tmrSend.Start()
         End If
     End Sub
 
