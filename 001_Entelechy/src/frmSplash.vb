@@ -98,13 +98,13 @@ Public NotInheritable Class frmSplash
             pctSTAR.Visible = False
             pctW2BN.Visible = False
             pctWAR3.Visible = False
-            pctBLIZ.Image = Image.FromFile(Icons_Temp & "\icons\" + "FLAG_1.png")
-            pctBNET.Image = Image.FromFile(Icons_Temp & "\icons\" + "FLAG_8.png")
-            pctDRTL.Image = Image.FromFile(Icons_Temp & "\icons\" + "DRTL.png")
-            pctD2DV.Image = Image.FromFile(Icons_Temp & "\icons\" + "D2DV.png")
-            pctSTAR.Image = Image.FromFile(Icons_Temp & "\icons\" + "STAR.png")
-            pctW2BN.Image = Image.FromFile(Icons_Temp & "\icons\" + "W2BN.png")
-            pctWAR3.Image = Image.FromFile(Icons_Temp & "\icons\" + "WAR3.png")
+            pctBLIZ.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "FLAG_1.png")))
+            pctBNET.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "FLAG_8.png")))
+            pctDRTL.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "DRTL.png")))
+            pctD2DV.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "D2DV.png")))
+            pctSTAR.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "STAR.png")))
+            pctW2BN.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "W2BN.png")))
+            pctWAR3.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\icons\" + "WAR3.png")))
             tmrUpdate.Start()
         End If
     End Sub
