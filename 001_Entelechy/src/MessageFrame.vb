@@ -303,7 +303,8 @@ Public Class MessageFrame
         pnlBox.ColumnCount = 1
         ' Row 0 holds the message and takes the spare height. Row 1 is sized to the buttons.
         pnlBox.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100.0!))
-        pnlBox.Dock = DockStyle.Fill
+        ' Not docked: on Mono a panel filling the auto-sized box grows the box on every layout pass.
+        pnlBox.Dock = DockStyle.None
         pnlBox.Name = "pnlBox"
         pnlBox.RowCount = 2
         pnlBox.RowStyles.Add(New RowStyle(SizeType.Percent, 100.0!))

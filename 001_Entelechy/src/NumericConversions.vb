@@ -7,7 +7,7 @@ Public Module NumericConversions
         inStr = inStr.ToUpper
         For Cnt As Integer = 0 To 255
             If Not allowed.Contains(Chr(Cnt)) Then
-                inStr = Replace(inStr, Chr(Cnt), String.Empty)
+                inStr = inStr.Replace(Chr(Cnt), String.Empty)
             End If
         Next
     End Sub
@@ -230,7 +230,7 @@ Public Module NumericConversions
                                                     "5"c, "6"c, "7"c, "8"c, "9"c, _
                                                     "A"c, "B"c, "C"c, "D"c, "E"c, "F"c}
         Cleanup(inHex, allowed)
-        If inHex.Length > 2 Then
+        If inHex.Length > 2 OrElse inHex.Length = 0 Then
             If inHex.Length Mod 2 = 0 Then
                 Dim outText As String = String.Empty
                 For cnt As Integer = 0 To inHex.Length - 1 Step 2
@@ -292,7 +292,7 @@ Public Module NumericConversions
             End If
             outHex &= currByte & " "
         Next
-        Return outHex.Substring(0, outHex.Length - 1)
+        Return outHex.TrimEnd(" "c)
     End Function
 
 #End Region

@@ -23,8 +23,7 @@ Partial Public Class frmAccountOptions
 
             cmbCDKey.Items.Clear()
             If Profiles(cmbProfile.SelectedIndex).Account.Client.Product = GameType.None Then Exit Sub
-            ' Expansion keys are the elements named "exp", so they are excluded here and listed
-            ' only in the expansion list below.
+            ' Expansion keys are kept apart in EXP_KEYS, so this list reads CD_KEYS only.
             Dim keyElements() As XElement = Array.FindAll(GetCDKeys(False).ToArray, Function(Key) Not Key.Name.LocalName = "exp")
 
             If keyElements.Count > 0 Then
@@ -69,9 +68,9 @@ Partial Public Class frmAccountOptions
             Dim ProdEx As GameType = Profiles(cmbProfile.SelectedIndex).Account.Client.Product
             If Profiles(cmbProfile.SelectedIndex).Account.Client.Product = GameType.WAR3 Then ProdEx = GameType.W3XP
 
-            ' Product matching below uses Prod with the expansion flag set. ProdEx is not passed
-            ' to ProdMatch.
-            Dim keyElements() As XElement = Array.FindAll(GetCDKeys(True).ToArray, Function(Key) Key.Name.LocalName = "exp")
+            ' AddCDKey stores expansion keys under the expansion's name (D2XP, W3XP), so those
+            ' elements are listed. Product matching below uses Prod with the expansion flag set.
+            Dim keyElements() As XElement = Array.FindAll(GetCDKeys(True).ToArray, Function(Key) Key.Name.LocalName = ProdEx.ToString)
             If keyElements.Count > 0 Then
                 For i As Integer = 0 To keyElements.Count - 1
                     Dim keyInfo As BnetClient.ProductKey = GrabKeyStruct(keyElements(i))
@@ -114,10 +113,10 @@ Partial Public Class frmAccountOptions
 
         ' Removes stored profile slots beyond the array's upper bound, so the store ends up
         ' holding as many profiles as the array. For example, with 5 stored and 3 left in the
-        ' array, slots 3 and 4 are removed. Removing a profile in this dialog only reaches the
-        ' store here, when OK is clicked.
+        ' array, slots 4 and then 3 are removed (from the top, as RemoveSettings shifts later IDs
+        ' down). Removing a profile in this dialog only reaches the store here, when OK is clicked.
         If UBound(Profiles) < ProfileCount() - 1 Then
-            For i = UBound(Profiles) + 1 To ProfileCount() - 1
+            For i = ProfileCount() - 1 To UBound(Profiles) + 1 Step -1
                 RemoveSettings(i)
             Next i
         End If
@@ -295,7 +294,8 @@ Partial Public Class frmAccountOptions
 
         LoadSettings(UBound(Profiles), Profiles(UBound(Profiles)))
         ' The placeholder name is numbered by list position, so a third entry gets number 3.
-        cmbProfile.Items.Add(ResString(My.Resources.ACCOUNTOPTIONS_PROFILE_DEFAULT, cmbProfile.Items.Count + 1))
+        Profiles(UBound(Profiles)).Account.ProfileName = ResString(My.Resources.ACCOUNTOPTIONS_PROFILE_DEFAULT, cmbProfile.Items.Count + 1)
+        cmbProfile.Items.Add(Profiles(UBound(Profiles)).Account.ProfileName)
         cmbProfile.SelectedIndex = cmbProfile.Items.Count - 1
         ' The handler only restarts the profile timer, so this extra call still leads to a single
         ' timer run.

@@ -53,7 +53,7 @@ Partial Public Class frmAccountOptions
     ''' </summary>
     Private Function ColorToRGBA(cColor As Color) As String
         Dim CArray = [Enum].GetValues(GetType(KnownColor))
-        Dim arrElements(CArray.Length) As KnownColor
+        Dim arrElements(CArray.Length - 1) As KnownColor
         Array.Copy(CArray, arrElements, CArray.Length)
 
         Dim CCArray As Color
@@ -344,8 +344,8 @@ Partial Public Class frmAccountOptions
         txtPassword.Text = Objects.Account.Password
         txtEMail.Text = Objects.Account.EMail
 
-        ' These indexes must follow the item order of cmbProduct. An unlisted product leaves the
-        ' selection unchanged.
+        ' These indexes must follow the item order of cmbProduct. An unlisted product (a new
+        ' profile has none) clears the selection, so no other profile's game is shown.
         Select Case Objects.Account.Client.Product
             Case BnetClient.GameType.DRTL : cmbProduct.SelectedIndex = 0
             Case BnetClient.GameType.DSHR : cmbProduct.SelectedIndex = 1
@@ -361,7 +361,11 @@ Partial Public Class frmAccountOptions
             Case BnetClient.GameType.WAR3 : cmbProduct.SelectedIndex = 11
             Case BnetClient.GameType.W3XP : cmbProduct.SelectedIndex = 12
             Case BnetClient.GameType.WOW : cmbProduct.SelectedIndex = 13
+            Case Else : cmbProduct.SelectedIndex = -1
         End Select
+        ' SelectedIndexChanged fires only on a change. Called directly so that a profile of the same
+        ' game as the previous one still gets its own key layout (the WAR3 expansion key box).
+        cmbProduct_SelectedIndexChanged(sender, e)
 
         txtStatString.Text = Objects.Account.StatString
         chkSpawn.Checked = Objects.Account.Client.Spawn
@@ -542,9 +546,9 @@ Partial Public Class frmAccountOptions
         Me.Enabled = False
 
         ' Stored profiles beyond the in-memory array are removed. Example: with 5 stored and 3 in
-        ' memory, indexes 3 and 4 are removed.
+        ' memory, indexes 4 and then 3 are removed.
         If UBound(Profiles) < ProfileCount() - 1 Then
-            For i = UBound(Profiles) + 1 To ProfileCount() - 1
+            For i = ProfileCount() - 1 To UBound(Profiles) + 1 Step -1
                 RemoveSettings(i)
             Next
         End If

@@ -228,9 +228,10 @@ Partial Public Class frmAccountOptions
                     pnlConnection.Controls.Remove(lblEXPKey)
                     pnlConnection.Controls.Add(chkEXPKey, 0, 3)
                 End If
-                ' A ProductVal of 0 in the stored expansion key leaves the field disabled and
-                ' empty. Any other value checks the box and enables the field.
+                ' A ProductVal of 0 in the stored expansion key clears the box and leaves the field
+                ' disabled and empty. Any other value checks the box and enables the field.
                 If Profiles(cmbProfile.SelectedIndex).Account.Client.EXPKey.ProductVal = 0 Then
+                    chkEXPKey.Checked = False
                     cmbEXPKey.Enabled = False
                     cmbEXPKey.Items.Clear()
                     cmbEXPKey.Text = String.Empty

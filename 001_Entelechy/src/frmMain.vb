@@ -457,7 +457,7 @@ Public Class frmMain
             End If
             Application.DoEvents()
         Next
-        For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
+        For i As Integer = tbsProfiles.TabPages.Count - 1 To 0 Step -1
             If UBound(cfgProfiles) < i Then
                 ' this tB is now GONE
                 RemoveProfile(i)

@@ -565,7 +565,6 @@ Module modSettings
                         If xFind.Name = "PROFILE" And CDbl(xFind.Attribute("ID").Value) > Index Then
                             Dim xID As XAttribute = xFind.Attribute("ID")
                             xID.Value = CDbl(xID.Value) - 1
-                            Exit For
                         End If
                     Next
                     Exit For
