@@ -55,15 +55,21 @@ Public Module Functions
         Return String.Join(If([Short], " ", ", "), Parts)
     End Function
 
-    ''' <summary>A CSS colour ("black", "#rrggbb", "#rgb", "rgb(…)", "rgba(…)") as a Color; Empty when unreadable.</summary>
+    ''' <summary>
+    ''' A CSS colour ("black", "#rrggbb", "#rgb", "rgb(…)", "rgba(…)", with or without " !important") as a Color;
+    ''' Empty when unreadable. An rgba alpha above 1 is 0-255 (as ColorToRGBA writes it), else a fraction.
+    ''' </summary>
     Public Function ColorStrToColor(ByVal Css As String) As Color
         If String.IsNullOrEmpty(Css) Then Return Color.Empty
-        Css = Css.Trim.ToLowerInvariant
+        Css = Css.Replace("!important", "").Trim.ToLowerInvariant
         Try
             If Css.StartsWith("rgb") Then
                 Dim v() As String = Css.Substring(Css.IndexOf("(") + 1).TrimEnd(")"c).Split(","c)
                 Dim a As Integer = 255
-                If v.Length > 3 Then a = CInt(Math.Round(Double.Parse(v(3), Globalization.CultureInfo.InvariantCulture) * 255))
+                If v.Length > 3 Then
+                    Dim Alpha As Double = Double.Parse(v(3), Globalization.CultureInfo.InvariantCulture)
+                    a = CInt(Math.Round(If(Alpha > 1, Alpha, Alpha * 255)))
+                End If
                 Return Color.FromArgb(a, CInt(v(0)), CInt(v(1)), CInt(v(2)))
             ElseIf Css.StartsWith("#") AndAlso Css.Length = 4 Then
                 Return ColorTranslator.FromHtml("#" & Css(1) & Css(1) & Css(2) & Css(2) & Css(3) & Css(3))

@@ -29,14 +29,7 @@ Public Class clsCSS
                 Dim c As Integer = Declaration.IndexOf(":"c)
                 If c > 0 Then Styles.Add(Declaration.Substring(0, c).Trim, Declaration.Substring(c + 1).Trim)
             Next
-            Dim Existing As ElementList.Element = Elements.Find(Selector)
-            If String.IsNullOrEmpty(Existing.Name) Then
-                Elements.Add(Selector, Styles)
-            Else
-                For Each s As StyleList.Style In Styles
-                    Existing.Styles.Add(s.Name, s.Value)
-                Next
-            End If
+            Elements.Add(Selector, Styles)
         Next
     End Sub
 
@@ -67,8 +60,16 @@ Public Class clsCSS
             End Sub
         End Structure
 
+        ''' <summary>Adds a rule, or sets its declarations in the rule with that selector.</summary>
         Public Sub Add(ByVal Name As String, ByVal Styles As StyleList)
-            Items.Add(New Element(Name, Styles))
+            Dim Existing As Element = Find(Name)
+            If String.IsNullOrEmpty(Existing.Name) Then
+                Items.Add(New Element(Name, Styles))
+            Else
+                For Each s As StyleList.Style In Styles
+                    Existing.Styles.Add(s.Name, s.Value)
+                Next
+            End If
         End Sub
 
         Public Sub Add(ByVal Item As Element)
