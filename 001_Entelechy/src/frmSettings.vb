@@ -97,7 +97,7 @@ Public Class frmSettings
         fd.DefaultExt = ".exe"
         fd.FileName = txtPath.Text
         fd.Filter = "Applications|*.exe|All Files|*.*"
-        fd.InitialDirectory = IO.Path.GetDirectoryName(txtPath.Text)
+        If Not String.IsNullOrEmpty(txtPath.Text) Then fd.InitialDirectory = IO.Path.GetDirectoryName(txtPath.Text)
         fd.Multiselect = False
         fd.ShowHelp = False
         fd.ShowReadOnly = False
