@@ -44,7 +44,8 @@ Public Class AlphaForm
     End Sub
 
     Protected Overrides Sub OnPaintBackground(e As PaintEventArgs)
-        MyBase.OnPaintBackground(e)
+        ' No layered window here: what the background leaves transparent shows black, not the transparency key.
+        e.Graphics.Clear(Color.Black)
         If _Background Is Nothing Then Exit Sub
         If EnhancedRendering Then e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         If SizeMode = SizeModes.Stretch Then
