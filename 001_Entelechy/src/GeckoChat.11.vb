@@ -130,10 +130,10 @@ Partial Public Class GeckoChat
                 Dim y As ULong = 2
                 For I As Integer = 0 To CInt(inty - 1)
                     Dim node As GeckoNode = Document.GetElementsByClassName("contents").Item(I)
-                    ' The join/leave row is found three levels above the contents node. ClassName
+                    ' The join/leave row is found five levels above the contents node. ClassName
                     ' must equal "joinleave" exactly, so an element with more than one class does
                     ' not match.
-                    If splitted AndAlso CType(CType(CType(node, GeckoNode).ParentElement, GeckoNode).ParentElement, GeckoNode).ParentElement.ClassName = "joinleave" Then Continue For
+                    If splitted AndAlso CType(CType(CType(node, GeckoNode).ParentElement, GeckoNode).ParentElement, GeckoNode).ParentElement.ParentElement.ParentElement.ClassName = "joinleave" Then Continue For
                     Dim msg As String
                     ' The text comes from the first case that fits. A plain text first child or a
                     ' protocol element takes all text. A second child with children takes a clone

@@ -48,7 +48,7 @@ Partial Public Class GeckoChat
 
                 ' While join/leave rows are hidden, they make up more than a third of the rows, so
                 ' the oldest hidden one is dropped before any visible message.
-                If ELNodes.Count > TRowCollection.Count / 3 Then
+                If ELNodes.Count > GetRows(TableElement) / 3 Then
                     Dim JoinLeaveNode = ELNodes(0)
 
                     If JoinLeaveNode Is Nothing = False Then TableElement.RemoveChild(JoinLeaveNode)

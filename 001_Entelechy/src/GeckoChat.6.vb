@@ -65,6 +65,7 @@ Partial Public Class GeckoChat
             ReconnectLeft = Left
             ' The notice is only added here. The timer ticks fill in the links and the countdown.
             AddChat(ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, ReconnectMessage, "CONRET")
+            HTMLizeMessage(ReconnectMessage)
             tmrReconnect.Start()
         End If
     End Sub
@@ -83,7 +84,6 @@ Partial Public Class GeckoChat
             Try
                 Dim ghe As GeckoHtmlElement = gwBrowse.Document.GetHtmlElementById("CONRET")
                 If Not (ghe Is Nothing) Then
-                    HTMLizeMessage(ReconnectMessage)
                     Dim d As GeckoHtmlElement = ghe.GetElementsByTagName("div").Last.GetElementsByTagName("span").Last
                     ' ReconnectLeft counts seconds and is passed to ConvertTime as milliseconds,
                     ' so 5 becomes 5000.
@@ -156,6 +156,7 @@ Partial Public Class GeckoChat
             BadPassOldPass = sPassword
             BadPassPass = sNewPassword
             AddChat(ctType, sName, sMessage, "BADPASS")
+            HTMLizeMessage(BadPassMessage)
             tmrBadPass.Start()
         End If
     End Sub

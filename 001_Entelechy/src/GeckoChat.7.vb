@@ -23,7 +23,6 @@ Partial Public Class GeckoChat
             ' The notice has no "BADPASS" element once EndBadPass has cleared the id, so late
             ' ticks stop here.
             If BadPass Is Nothing Then Exit Sub
-            HTMLizeMessage(BadPassMessage)
             ' The count is rendered first and then decremented, so a start of 3 shows 3, 2 and 1.
             ' The fourth tick renders the plain links and ends the notice.
             If BadPassLeft > 0 Then

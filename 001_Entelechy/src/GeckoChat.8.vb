@@ -298,7 +298,7 @@ Partial Public Class GeckoChat
     End Sub
 
     Private Function GetRows(ByVal tTable As Gecko.GeckoHtmlElement) As Integer
-        Return tTable.GetElementsByTagName("tr").Count
+        Return tTable.ChildNodes.Where(Function(n) n.NodeType = Gecko.NodeType.Element).Count
     End Function
 
     Private Function TraverseTextContent(ByRef Node As Gecko.GeckoNode) As Gecko.GeckoNode()

@@ -410,7 +410,6 @@ Public Class MessageFrame
         If Not Me.disposedValue Then
             If disposing Then
                 bClose = True
-                oBox = Nothing
             End If
         End If
         Me.disposedValue = True
