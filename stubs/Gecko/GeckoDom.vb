@@ -49,10 +49,13 @@ Namespace Gecko
             s_Wrappers.Add(node, wrapper)
         End Sub
 
-        ''' <summary>Has the browser showing this node's document repaint it (there is no renderer; the control paints the page).</summary>
+        ''' <summary>
+        ''' Has the browser showing this node's document repaint it (there is no renderer; the control paints the page)
+        ''' when the node is in the page: a node not (or no longer) in it, such as a clone the painter reads, shows nothing.
+        ''' </summary>
         Friend Sub Changed()
             Dim document As GeckoDocument = TryCast(Wrap(If(m_Node.Owner, m_Node)), GeckoDocument)
-            If document IsNot Nothing AndAlso document.Browser IsNot Nothing Then document.Browser.PageChanged(document)
+            If document IsNot Nothing AndAlso document.Browser IsNot Nothing AndAlso document.AngleNode.Contains(m_Node) Then document.Browser.PageChanged(document)
         End Sub
 
         Private Shared Function CreateWrapper(node As INode) As GeckoNode
