@@ -411,7 +411,6 @@ Public Class MessageFrame
         If Not Me.disposedValue Then
             If disposing Then
                 bClose = True
-                oBox = Nothing
             End If
         End If
         Me.disposedValue = True
