@@ -54,8 +54,6 @@ Namespace Gecko
         ''' when the node is in the page: a node not (or no longer) in it, such as a clone the painter reads, shows nothing.
         ''' </summary>
         Friend Sub Changed()
-            ' A node outside the page (a clone, a new element not yet appended) changes nothing shown.
-            If m_Node.Owner IsNot Nothing AndAlso Not m_Node.Owner.Contains(m_Node) Then Return
             Dim document As GeckoDocument = TryCast(Wrap(If(m_Node.Owner, m_Node)), GeckoDocument)
             If document IsNot Nothing AndAlso document.Browser IsNot Nothing AndAlso document.AngleNode.Contains(m_Node) Then document.Browser.PageChanged(document)
         End Sub
