@@ -117,6 +117,22 @@ Public Class ChatTests
         Assert.True(WaitFor(Function() Not a.lvUsers.Items.ContainsKey("bob") AndAlso ChatText(a.gChat).Contains("has left")))
     End Sub
 
+    ' J06: a whisper opens the contact's whisper window; typing there whispers back.
+    <Fact>
+    Public Sub AWhisperOpensTheContactsWindowWhichWhispersBack()
+        Dim a As BnetClient = Online(NewClient("alice", "secret1"))
+        Dim b As BnetClient = NewClient("bob", "secret2")
+        b.Config.Display.WhisWin = 1
+        Online(b)
+        a.SendMessage("/w bob are you there")
+        Assert.True(WaitFor(Function() b.pnlWhispers.Controls.OfType(Of WhisWin).Any(Function(w) CStr(w.Tag) = "alice")))
+        Dim win As WhisWin = b.pnlWhispers.Controls.OfType(Of WhisWin).First
+        Assert.True(WaitFor(Function() ChatText(win.gWhisper).Contains("are you there")))
+        win.txtSend.Text = "yes I am"
+        win.cmdSend.PerformClick()
+        Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("yes I am")))
+    End Sub
+
     <Fact>
     Public Sub LongLinesArriveSplitAndUtf8SurvivesTheRoundTrip()
         Dim a As BnetClient = Online(NewClient("alice", "secret1", True))
