@@ -30,6 +30,7 @@ Partial Public Class BnetClient
     Private ClientToken As UInteger
     Private ServerToken As UInteger
     Private LogonType As UInteger
+    Private SrpLogon As SRP
     Private ConnectedAt As Integer
     Private ReadOnly SendQueue As New Queue(Of String)
     Private NextSend As Date = Date.MinValue
@@ -436,6 +437,14 @@ Partial Public Class BnetClient
             Exit Sub
         End If
         SetStatus(STATUS_LOGGINGON)
+        If LogonType = 2 Then
+            SrpLogon = New SRP(_Config.Account.Username, Password)
+            Dim a As New BNCSPacket(BNCS_AUTH_ACCOUNTLOGON)
+            a.InsertByteArray(SrpLogon.PublicKey)
+            a.InsertCString(_Config.Account.Username)
+            Send(a)
+            Exit Sub
+        End If
         Dim p As New BNCSPacket(BNCS_LOGONRESPONSE2)
         p.InsertUInt32(ClientToken)
         p.InsertUInt32(ServerToken)
@@ -464,6 +473,43 @@ Partial Public Class BnetClient
         End Select
     End Sub
 
+    ''' <summary>0x53: the salt and B, answered with M1 in 0x54.</summary>
+    Private Sub OnAuthAccountLogon(ByVal r As BNCSReader)
+        Select Case r.ReadUInt32
+            Case 0
+                Dim Salt() As Byte = r.ReadByteArray(32)
+                Dim p As New BNCSPacket(BNCS_AUTH_ACCOUNTLOGONPROOF)
+                p.InsertByteArray(SrpLogon.Proof(Salt, r.ReadByteArray(32)))
+                Send(p)
+            Case 1
+                gChat.BadPassAlert(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The account " & _Config.Account.Username & " does not exist.", 20, _Config.Account.Username, _Config.Account.Password, String.Empty)
+            Case Else
+                gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The account " & _Config.Account.Username & " must be upgraded before it can log on.")
+                BNCS_Disconnect(False)
+        End Select
+    End Sub
+
+    ''' <summary>0x54: the server's M2 proves it knows the verifier; then as after 0x3A.</summary>
+    Private Sub OnAuthAccountLogonProof(ByVal r As BNCSReader)
+        Dim Result As UInteger = r.ReadUInt32
+        Dim M2() As Byte = r.ReadByteArray(20)
+        Select Case Result
+            Case 0, &HE
+                If Not SrpLogon.CheckServerProof(M2) Then
+                    gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The server's password proof is wrong.")
+                    BNCS_Disconnect(False)
+                    Exit Sub
+                End If
+                gChat.AddChat(GeckoChat.ChatType.ServiceSuccess, My.Resources.PROTOCOL_BNCS, "Logged on as " & _Config.Account.Username & ".")
+                If Result = &HE Then OnSetEmail()
+                EnterChat()
+            Case 2
+                gChat.BadPassAlert(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "Wrong password for " & _Config.Account.Username & ".", 50, _Config.Account.Username, _Config.Account.Password, String.Empty)
+            Case Else
+                gChat.BadPassAlert(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The account " & _Config.Account.Username & " was refused: " & r.ReadCString, 51, _Config.Account.Username, _Config.Account.Password, String.Empty)
+        End Select
+    End Sub
+
     Private Sub OnCreateAccount2(ByVal r As BNCSReader)
         Dim Result As UInteger = r.ReadUInt32
         Select Case Result
@@ -471,7 +517,7 @@ Partial Public Class BnetClient
                 gChat.AddChat(GeckoChat.ChatType.ServiceSuccess, My.Resources.PROTOCOL_BNCS, "Account " & _Config.Account.Username & " created.")
                 Logon(_Config.Account.Password)
             Case Else
-                Dim Reasons As New Dictionary(Of UInteger, String) From {{2UI, "contains characters that are not allowed"}, {3UI, "contains a banned word"}, {4UI, "already exists"}, {6UI, "is too short"}}
+                Dim Reasons As New Dictionary(Of UInteger, String) From {{2UI, "contains characters that are not allowed"}, {3UI, "contains a banned word"}, {4UI, "already exists"}, {6UI, "is too short"}, {7UI, "contains characters that are not allowed"}}
                 gChat.BadPassAlert(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The account " & _Config.Account.Username & " could not be created: it " & If(Reasons.ContainsKey(Result), Reasons(Result), "was refused (" & Result & ")") & ".", 31, _Config.Account.Username, _Config.Account.Password, String.Empty)
         End Select
     End Sub
@@ -482,6 +528,15 @@ Partial Public Class BnetClient
         If Not String.IsNullOrEmpty(e.Username) Then _Config.Account.Username = e.Username
         Select Case e.Response
             Case 1
+                If LogonType = 2 Then
+                    Dim Salt() As Byte = SRP.NewSalt
+                    Dim c As New BNCSPacket(BNCS_AUTH_ACCOUNTCREATE)
+                    c.InsertByteArray(Salt)
+                    c.InsertByteArray(New SRP(_Config.Account.Username, _Config.Account.Password).Verifier(Salt))
+                    c.InsertCString(_Config.Account.Username)
+                    Send(c)
+                    Exit Sub
+                End If
                 Dim p As New BNCSPacket(BNCS_CREATEACCOUNT2)
                 p.InsertByteArray(XSHA.HashPassword(_Config.Account.Password))
                 p.InsertCString(_Config.Account.Username)
@@ -563,18 +618,13 @@ Partial Public Class BnetClient
                 Case BNCS_AUTH_INFO : OnAuthInfo(r)
                 Case BNCS_AUTH_CHECK : OnAuthCheck(r)
                 Case BNCS_LOGONRESPONSE2 : OnLogonResponse2(r)
-                Case BNCS_CREATEACCOUNT2 : OnCreateAccount2(r)
+                Case BNCS_CREATEACCOUNT2, BNCS_AUTH_ACCOUNTCREATE : OnCreateAccount2(r)
+                Case BNCS_AUTH_ACCOUNTLOGON : OnAuthAccountLogon(r)
+                Case BNCS_AUTH_ACCOUNTLOGONPROOF : OnAuthAccountLogonProof(r)
                 Case BNCS_CHANGEPASSWORD : OnChangePassword(r)
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)
-                Case BNCS_SETEMAIL
-                    If Not String.IsNullOrEmpty(_Config.Account.EMail) Then
-                        Dim p As New BNCSPacket(BNCS_SETEMAIL)
-                        p.InsertCString(_Config.Account.EMail)
-                        Send(p)
-                    Else
-                        gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "The server asks for an e-mail address for this account: Profile > Options > Change e-mail.")
-                    End If
+                Case BNCS_SETEMAIL : OnSetEmail()
                 Case BNCS_FRIENDSLIST
                     Friends.Clear()
                     Dim Count As Integer = r.ReadByte
@@ -598,6 +648,17 @@ Partial Public Class BnetClient
         Catch ex As IO.EndOfStreamException
             gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "Packet 0x" & Hex(r.PacketID) & " was too short.")
         End Try
+    End Sub
+
+    ''' <summary>The server asks for an e-mail address (0x59, or 0x54 status &amp;HE).</summary>
+    Private Sub OnSetEmail()
+        If Not String.IsNullOrEmpty(_Config.Account.EMail) Then
+            Dim p As New BNCSPacket(BNCS_SETEMAIL)
+            p.InsertCString(_Config.Account.EMail)
+            Send(p)
+        Else
+            gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "The server asks for an e-mail address for this account: Profile > Options > Change e-mail.")
+        End If
     End Sub
 
     Private Sub SendPing(ByVal Cookie As UInteger)
