@@ -1,6 +1,8 @@
 ' Stand-in for the Battle.net chat server: its account database, as a plain text file with one line
 ' per account: name, a tab, and the 40 hex digits of XSHA.HashPassword(password) (the client lower-cases
-' the password and hashes its Latin-1 bytes with the broken SHA-1). Names are matched case-insensitively.
+' the password and hashes its Latin-1 bytes with the broken SHA-1; empty for an account made by 0x52),
+' then for the SRP log-on of WAR3/W3XP a tab, the 64 hex digits of the salt, a tab and the 64 of the
+' verifier (absent in older lines: such an account has no SRP log-on). Names are matched case-insensitively.
 
 ''' <summary>
 ''' The accounts, loaded from the file at start and written back on every change. Thread-safe.
@@ -18,6 +20,8 @@ Public Class AccountStore
     ' Account name as created -> password hash (20 bytes).
     Private ReadOnly m_Hashes As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly m_Names As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    ' Account name -> {SRP salt, SRP verifier} (32 bytes each), for the accounts that have them.
+    Private ReadOnly m_Srp As New Dictionary(Of String, Byte()())(StringComparer.OrdinalIgnoreCase)
 
     Public Sub New(ByVal Path As String)
         m_Path = Path
@@ -26,9 +30,12 @@ Public Class AccountStore
             Dim parts As String() = line.Trim.Split(ControlChars.Tab)
             If parts.Length < 2 OrElse parts(0).Length = 0 Then Continue For
             Dim hash As Byte() = FromHex(parts(1).Trim)
-            If hash Is Nothing Then Continue For
+            Dim srp As Byte()() = If(parts.Length < 4, Nothing, {FromHex(parts(2).Trim, 32), FromHex(parts(3).Trim, 32)})
+            If srp IsNot Nothing AndAlso (srp(0) Is Nothing OrElse srp(1) Is Nothing) Then srp = Nothing
+            If hash Is Nothing AndAlso srp Is Nothing Then Continue For
             m_Hashes(parts(0)) = hash
             m_Names(parts(0)) = parts(0)
+            If srp IsNot Nothing Then m_Srp(parts(0)) = srp
         Next
     End Sub
 
@@ -56,6 +63,14 @@ Public Class AccountStore
         End SyncLock
     End Function
 
+    ''' <summary>The account's SRP salt and verifier, or Nothing when it has none.</summary>
+    Public Function GetSrp(ByVal Name As String) As Byte()()
+        SyncLock m_Lock
+            If m_Srp.ContainsKey(Name) Then Return m_Srp(Name)
+            Return Nothing
+        End SyncLock
+    End Function
+
     ''' <summary>0 when the name may be used; else the 0x3D status: 6 too short, 2 bad characters.</summary>
     Public Shared Function CheckName(ByVal Name As String) As UInteger
         If Name.Length < 2 Then Return CREATE_TOOSHORT
@@ -65,27 +80,32 @@ Public Class AccountStore
         Return CREATE_OK
     End Function
 
-    ''' <summary>Creates the account and appends it to the file. Returns the 0x3D status.</summary>
-    Public Function Create(ByVal Name As String, ByVal PasswordHash As Byte()) As UInteger
+    ''' <summary>Creates the account (PasswordHash Nothing for 0x52, Srp Nothing for 0x3D) and appends it to the file. Returns the 0x3D status.</summary>
+    Public Function Create(ByVal Name As String, ByVal PasswordHash As Byte(), Optional ByVal Srp As Byte()() = Nothing) As UInteger
         Dim status As UInteger = CheckName(Name)
         If status <> CREATE_OK Then Return status
         SyncLock m_Lock
             If m_Hashes.ContainsKey(Name) Then Return CREATE_EXISTS
             m_Hashes(Name) = PasswordHash
             m_Names(Name) = Name
-            File.AppendAllText(m_Path, Name & ControlChars.Tab & ToHex(PasswordHash) & ControlChars.Lf)
+            If Srp IsNot Nothing Then m_Srp(Name) = Srp
+            File.AppendAllText(m_Path, Line(Name))
         End SyncLock
         Return CREATE_OK
     End Function
 
-    ''' <summary>Replaces the password hash of an existing account and rewrites the file.</summary>
-    Public Function SetHash(ByVal Name As String, ByVal PasswordHash As Byte()) As Boolean
+    ''' <summary>
+    ''' Replaces the password hash of an existing account, and its SRP salt and verifier (a change by 0x31,
+    ''' which gives none, drops the old ones: they belong to the old password), and rewrites the file.
+    ''' </summary>
+    Public Function SetHash(ByVal Name As String, ByVal PasswordHash As Byte(), Optional ByVal Srp As Byte()() = Nothing) As Boolean
         SyncLock m_Lock
             If Not m_Hashes.ContainsKey(Name) Then Return False
             m_Hashes(Name) = PasswordHash
+            If Srp IsNot Nothing Then m_Srp(Name) = Srp Else m_Srp.Remove(Name)
             Dim sb As New StringBuilder
             For Each k As String In m_Hashes.Keys
-                sb.Append(m_Names(k)).Append(ControlChars.Tab).Append(ToHex(m_Hashes(k))).Append(ControlChars.Lf)
+                sb.Append(Line(k))
             Next
             File.WriteAllText(m_Path, sb.ToString)
         End SyncLock
@@ -104,14 +124,21 @@ Public Class AccountStore
         Return XSHA.CalculateHash(data)
     End Function
 
+    ''' <summary>The file line of an account. Call under m_Lock.</summary>
+    Private Function Line(ByVal Name As String) As String
+        Dim text As String = m_Names(Name) & ControlChars.Tab & If(m_Hashes(Name) Is Nothing, "", ToHex(m_Hashes(Name)))
+        If m_Srp.ContainsKey(Name) Then text &= ControlChars.Tab & ToHex(m_Srp(Name)(0)) & ControlChars.Tab & ToHex(m_Srp(Name)(1))
+        Return text & ControlChars.Lf
+    End Function
+
     Public Shared Function ToHex(ByVal data As Byte()) As String
         Return BitConverter.ToString(data).Replace("-", "").ToLowerInvariant
     End Function
 
-    Public Shared Function FromHex(ByVal hex As String) As Byte()
-        If hex.Length <> 40 Then Return Nothing
-        Dim result(19) As Byte
-        For i As Integer = 0 To 19
+    Public Shared Function FromHex(ByVal hex As String, Optional ByVal size As Integer = 20) As Byte()
+        If hex.Length <> size * 2 Then Return Nothing
+        Dim result(size - 1) As Byte
+        For i As Integer = 0 To size - 1
             If Not Byte.TryParse(hex.Substring(i * 2, 2), Globalization.NumberStyles.HexNumber, Nothing, result(i)) Then Return Nothing
         Next
         Return result

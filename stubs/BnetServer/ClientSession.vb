@@ -1,7 +1,8 @@
 ' Stand-in for the Battle.net chat server: one client connection. The first byte picks the protocol
 ' (0x01 chat, 0x02 file transfer); chat messages go through HandleMessage's Select Case, one handler
 ' per message id. Log-on: 0x50 AUTH_INFO, 0x51 AUTH_CHECK (accepted unchecked), 0x3A LOGONRESPONSE2
-' (password hash, logon type 0), account creation and password change. Chat is in ClientSession.Chat.vb.
+' (password hash, logon type 0) or 0x53/0x54 (SRP, logon type 2, WAR3/W3XP), account creation (0x3D,
+' 0x52) and password change. Chat is in ClientSession.Chat.vb.
 
 Partial Public Class ClientSession
     Private ReadOnly m_State As ServerState
@@ -19,6 +20,9 @@ Partial Public Class ClientSession
     Private m_PingCookie As UInteger
     Private m_PingSent As Stopwatch
     Private m_Account As String = String.Empty
+    ' The SRP log-on under way (between 0x53 and 0x54) and its account.
+    Private m_Srp As SrpSession
+    Private m_SrpAccount As String
 
     Public Sub New(ByVal State As ServerState, ByVal Client As TcpClient)
         m_State = State
@@ -122,6 +126,12 @@ Partial Public Class ClientSession
                 OnLogonResponse2(r)
             Case BNCS_CREATEACCOUNT2
                 OnCreateAccount2(r)
+            Case BNCS_AUTH_ACCOUNTCREATE
+                OnAuthAccountCreate(r)
+            Case BNCS_AUTH_ACCOUNTLOGON
+                OnAuthAccountLogon(r)
+            Case BNCS_AUTH_ACCOUNTLOGONPROOF
+                OnAuthAccountLogonProof(r)
             Case BNCS_CHANGEPASSWORD
                 OnChangePassword(r)
             Case BNCS_RESETPASSWORD
@@ -186,7 +196,7 @@ Partial Public Class ClientSession
         m_PingSent = Nothing
     End Sub
 
-    ''' <summary>0x50: PING, then logon type, server token, UDP value, archive time and name, formula.</summary>
+    ''' <summary>0x50: PING, then logon type, server token, UDP value, archive time and name, formula (and for SRP a 128-byte server signature, zeros here).</summary>
     Private Sub OnAuthInfo(ByVal r As PacketReader)
         r.ReadUInt32() ' protocol
         m_Platform = r.ReadUInt32
@@ -209,16 +219,16 @@ Partial Public Class ClientSession
         p.WriteString("ver-IX86-" & m_State.NextRandom(8) & ".mpq")
         p.WriteString("A=" & m_State.NextRandom & " B=" & m_State.NextRandom & " C=" & m_State.NextRandom &
                       " 4 A=A^S B=B-C C=C^A A=A+B")
+        If LogonType = 2 Then p.WriteBytes(New Byte(127) {})
         Send(p)
     End Sub
 
     ''' <summary>
-    ''' The logon type offered in 0x50: 0 (password hash) for every product. WAR3/W3XP would get 2 (SRP,
-    ''' with a 128-byte server signature after the formula) once 0x53/0x54 are served.
+    ''' The logon type offered in 0x50: 2 (SRP) for WAR3/W3XP, 0 (password hash) for every other product.
     ''' </summary>
     Private ReadOnly Property LogonType As UInteger
         Get
-            Return 0
+            Return If(CodeText(m_Product) = "WAR3" OrElse CodeText(m_Product) = "W3XP", 2UI, 0UI)
         End Get
     End Property
 
@@ -302,6 +312,48 @@ Partial Public Class ClientSession
         Log("change password " & name & " from " & m_Peer & ": " & If(changed, "changed", "failed"))
         Dim p As New PacketWriter(BNCS_CHANGEPASSWORD)
         p.WriteUInt32(If(changed, 1UI, 0UI))
+        Send(p)
+    End Sub
+
+    ''' <summary>0x52: 0 created, 4 exists, 7 bad characters (or too short).</summary>
+    Private Sub OnAuthAccountCreate(ByVal r As PacketReader)
+        Dim salt As Byte() = r.ReadBytes(32)
+        Dim verifier As Byte() = r.ReadBytes(32)
+        Dim name As String = r.ReadString
+        Dim status As UInteger = m_State.Accounts.Create(name, Nothing, {salt, verifier})
+        If status <> AccountStore.CREATE_OK AndAlso status <> AccountStore.CREATE_EXISTS Then status = 7
+        Log("create SRP account " & name & " from " & m_Peer & ": " & If(status = 0, "created", "refused (" & status & ")"))
+        Dim p As New PacketWriter(BNCS_AUTH_ACCOUNTCREATE)
+        p.WriteUInt32(status)
+        Send(p)
+    End Sub
+
+    ''' <summary>0x53: A and the name; 0 with salt and B, or 1 when the account has no SRP verifier.</summary>
+    Private Sub OnAuthAccountLogon(ByVal r As PacketReader)
+        Dim clientKey As Byte() = r.ReadBytes(32)
+        Dim name As String = r.ReadString
+        m_SrpAccount = m_State.Accounts.Find(name)
+        Dim srp As Byte()() = If(m_SrpAccount Is Nothing, Nothing, m_State.Accounts.GetSrp(m_SrpAccount))
+        m_Srp = If(srp Is Nothing, Nothing, New SrpSession(name, srp(0), srp(1), clientKey))
+        Log("SRP logon " & name & " from " & m_Peer & ": " & If(m_Srp Is Nothing, "no such account", "proof asked"))
+        Dim p As New PacketWriter(BNCS_AUTH_ACCOUNTLOGON)
+        p.WriteUInt32(If(m_Srp Is Nothing, 1UI, 0UI))
+        p.WriteBytes(If(m_Srp Is Nothing, New Byte(31) {}, srp(0)))
+        p.WriteBytes(If(m_Srp Is Nothing, New Byte(31) {}, m_Srp.ServerKey))
+        Send(p)
+    End Sub
+
+    ''' <summary>0x54: M1; 0 and M2 when it proves the password, else 2 (wrong password).</summary>
+    Private Sub OnAuthAccountLogonProof(ByVal r As PacketReader)
+        Dim m1 As Byte() = r.ReadBytes(20)
+        Dim m2 As Byte() = If(m_Srp Is Nothing, Nothing, m_Srp.Check(m1))
+        If m2 IsNot Nothing Then m_Account = m_SrpAccount
+        Log("SRP proof from " & Who & ": " & If(m2 Is Nothing, "wrong password", "ok"))
+        m_Srp = Nothing
+        Dim p As New PacketWriter(BNCS_AUTH_ACCOUNTLOGONPROOF)
+        p.WriteUInt32(If(m2 Is Nothing, 2UI, 0UI))
+        p.WriteBytes(If(m2, New Byte(19) {}))
+        p.WriteString(String.Empty)
         Send(p)
     End Sub
 End Class

@@ -20,6 +20,9 @@ Public Module BncsIds
     Public Const BNCS_CREATEACCOUNT2 As Byte = &H3D
     Public Const BNCS_AUTH_INFO As Byte = &H50
     Public Const BNCS_AUTH_CHECK As Byte = &H51
+    Public Const BNCS_AUTH_ACCOUNTCREATE As Byte = &H52
+    Public Const BNCS_AUTH_ACCOUNTLOGON As Byte = &H53
+    Public Const BNCS_AUTH_ACCOUNTLOGONPROOF As Byte = &H54
     Public Const BNCS_SETEMAIL As Byte = &H59
     Public Const BNCS_RESETPASSWORD As Byte = &H5A
     Public Const BNCS_CHANGEEMAIL As Byte = &H5B

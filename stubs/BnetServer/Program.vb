@@ -1,7 +1,7 @@
 ' Stand-in for the Battle.net chat server: the program. Listens on 127.0.0.1 only and serves each
 ' connection on its own thread (ClientSession). Usage:
 '   BnetServer.exe [port] [accounts-file]              serve (port 6112, ./accounts.txt by default)
-'   BnetServer.exe --add name password [accounts-file]  add an account, or set its password
+'   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
 
 Module Program
 
@@ -40,12 +40,14 @@ Module Program
         End If
         Dim store As New AccountStore(If(args.Length > 3, args(3), DefaultAccounts))
         Dim hash As Byte() = XSHA.HashPassword(args(2))
+        Dim salt As Byte() = SrpSession.RandomBytes()
+        Dim srp As Byte()() = {salt, SrpSession.MakeVerifier(args(1), args(2), salt)}
         If store.Find(args(1)) IsNot Nothing Then
-            store.SetHash(args(1), hash)
+            store.SetHash(args(1), hash, srp)
             Console.WriteLine("password changed for " & store.Find(args(1)))
             Return 0
         End If
-        Select Case store.Create(args(1), hash)
+        Select Case store.Create(args(1), hash, srp)
             Case AccountStore.CREATE_OK
                 Console.WriteLine("account created: " & args(1))
                 Return 0
