@@ -227,6 +227,12 @@ Public Class GeckoChatTests
             Assert.Equal({41, 3}, {result.ID, result.Response})
             Assert.Equal({"al", "new", "old"}, {result.Username, result.Password, result.OldPassword})
             Assert.Equal("Bad <password> & more", row.GetElementsByTagName("span").Last.TextContent)
+            ' A prompt counting down on Cancel (the wrong-password one of the SRP log-on) ends in Cancel.
+            result = Nothing
+            c.BadPassAlert(ChatType.ServiceError, "BNCS", "Wrong password", 50, "al", "old", "")
+            Assert.True(WaitFor(Function() span() IsNot Nothing AndAlso span().TextContent.Contains("Cancel (")))
+            Assert.True(WaitFor(Function() result IsNot Nothing, 5000))
+            Assert.Equal({50, 4}, {result.ID, result.Response})
         End Using
     End Sub
 

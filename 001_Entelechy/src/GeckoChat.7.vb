@@ -71,13 +71,12 @@ Partial Public Class GeckoChat
                 ' ending.
                 If BadPassLeft = 0 Then
                     Select Case BadPassID
-                        ' Result codes by id: 10, 20, 23 and 30 give 1; 40 and 50 give 2; 41 gives
-                        ' 3; 21, 22, 31 and 51 give 4. Any other id reaches 0 without raising
-                        ' BadPassResult.
+                        ' Result codes by id: 10, 20, 23 and 30 give 1; 41 gives 3; 11, 40 and 50,
+                        ' which count down on Cancel, and 21, 22, 31 and 51 give 4.
                         Case 10, 20, 23, 30
                             EndBadPass(1)
-                        Case 40, 50
-                            EndBadPass(2)
+                        Case 11, 40, 50
+                            EndBadPass(4)
                         Case 41
                             EndBadPass(3)
                         Case 21
