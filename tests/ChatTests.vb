@@ -1,5 +1,4 @@
 Imports Entelechy
-Imports System.Net.Sockets
 
 ''' <summary>
 ''' J04/J05: profiles log on to the Battle.net stand-in (started here on a free loopback port) and chat with each
@@ -7,69 +6,11 @@ Imports System.Net.Sockets
 ''' </summary>
 <Collection("Program")>
 Public Class ChatTests
-    Implements IDisposable
-
-    Private ReadOnly Server As Process
-    Private ReadOnly Port As Integer
-    Private ReadOnly Hashes As String
-    Private ReadOnly Forms As New List(Of Form)
+    Inherits StandInHost
 
     Public Sub New()
-        Dim dir As String = NewAppData()
-        Dim engine As String = Path.Combine(dir, "engine")
-        Using zip As New Ionic.Zip.ZipFile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "gecko.zip"))
-            zip.ExtractAll(engine)
-        End Using
-        Gecko.Xpcom.Initialize(engine)
-        Hashes = Path.Combine(dir, "Hashes")
-        Directory.CreateDirectory(Path.Combine(Hashes, "STAR"))
-        For Each f As String In {"Starcraft.exe", "Storm.dll", "Battle.snp"}
-            File.WriteAllBytes(Path.Combine(Hashes, "STAR", f), Enumerable.Range(0, 1500).Select(Function(i) CByte((i * 7 + f.Length) And 255)).ToArray)
-        Next
-        Dim listener As New TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
-        Dim accounts As String = Path.Combine(dir, "accounts.txt")
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BnetServer.exe")
-        For Each a As String() In {New String() {"alice", "secret1"}, New String() {"bob", "secret2"}}
-            Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --add {a(0)} {a(1)} ""{accounts}""") With {.UseShellExecute = False}).WaitForExit()
-        Next
-        Server = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {Port} ""{accounts}""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Dim ready As New Threading.ManualResetEvent(False)
-        AddHandler Server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing AndAlso e.Data.StartsWith("listening") Then ready.Set()
-        Server.BeginOutputReadLine()
-        Server.BeginErrorReadLine()
-        Assert.True(ready.WaitOne(20000))
+        MyBase.New(BnetClient.GameType.STAR, {"Starcraft.exe", "Storm.dll", "Battle.snp"}, "alice", "secret1", "bob", "secret2")
     End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Forms
-            f.Dispose()
-        Next
-        If Not Server.HasExited Then Server.Kill()
-    End Sub
-
-    ''' <summary>A client on its own window, as a tab holds it, with a STAR profile on the stand-in.</summary>
-    Private Function NewClient(account As String, password As String, Optional utf8 As Boolean = False) As BnetClient
-        Dim f As New Form With {.Size = New Size(700, 500)}
-        Dim c As New BnetClient With {.Dock = DockStyle.Fill}
-        f.Controls.Add(c)
-        Forms.Add(f)
-        f.Show()
-        Dim cfg As New BnetClient.cConfig
-        cfg.Server = "127.0.0.1:" & Port
-        cfg.HashPath = Hashes
-        cfg.UTF8 = utf8
-        cfg.AutoReconnect = False
-        cfg.Account.Username = account
-        cfg.Account.Password = password
-        cfg.Account.HomeChannel = "Test"
-        cfg.Account.Client.Product = BnetClient.GameType.STAR
-        c.Config = cfg
-        Assert.True(WaitFor(Function() c.gChat.IsLoaded))
-        Return c
-    End Function
 
     Private Function Online(c As BnetClient) As BnetClient
         c.BNCS_Connect()

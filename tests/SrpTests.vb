@@ -1,5 +1,4 @@
 Imports Entelechy
-Imports System.Net.Sockets
 Imports System.Numerics
 
 ''' <summary>
@@ -8,79 +7,11 @@ Imports System.Numerics
 ''' </summary>
 <Collection("Program")>
 Public Class SrpTests
-    Implements IDisposable
-
-    Private ReadOnly Server As Process
-    Private ReadOnly Port As Integer
-    Private ReadOnly Hashes As String
-    Private ReadOnly Forms As New List(Of Form)
-    Private ReadOnly ServerLog As New List(Of String)
+    Inherits StandInHost
 
     Public Sub New()
-        Dim dir As String = NewAppData()
-        Dim engine As String = Path.Combine(dir, "engine")
-        Using zip As New Ionic.Zip.ZipFile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "gecko.zip"))
-            zip.ExtractAll(engine)
-        End Using
-        Gecko.Xpcom.Initialize(engine)
-        Hashes = Path.Combine(dir, "Hashes")
-        Directory.CreateDirectory(Path.Combine(Hashes, "WAR3"))
-        For Each f As String In {"war3.exe", "Storm.dll", "game.dll"}
-            File.WriteAllBytes(Path.Combine(Hashes, "WAR3", f), Enumerable.Range(0, 1500).Select(Function(i) CByte((i * 7 + f.Length) And 255)).ToArray)
-        Next
-        Dim listener As New TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
-        Dim accounts As String = Path.Combine(dir, "accounts.txt")
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BnetServer.exe")
-        Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --add alice secret1 ""{accounts}""") With {.UseShellExecute = False}).WaitForExit()
-        Server = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {Port} ""{accounts}""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Dim ready As New Threading.ManualResetEvent(False)
-        AddHandler Server.OutputDataReceived, Sub(sender, e)
-                                                  If e.Data Is Nothing Then Exit Sub
-                                                  SyncLock ServerLog
-                                                      ServerLog.Add(e.Data)
-                                                  End SyncLock
-                                                  If e.Data.StartsWith("listening") Then ready.Set()
-                                              End Sub
-        Server.BeginOutputReadLine()
-        Server.BeginErrorReadLine()
-        Assert.True(ready.WaitOne(20000))
+        MyBase.New(BnetClient.GameType.WAR3, {"war3.exe", "Storm.dll", "game.dll"}, "alice", "secret1")
     End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Forms
-            f.Dispose()
-        Next
-        If Not Server.HasExited Then Server.Kill()
-    End Sub
-
-    ''' <summary>A client on its own window, as a tab holds it, with a WAR3 profile (empty CD key) on the stand-in.</summary>
-    Private Function NewClient(account As String, password As String) As BnetClient
-        Dim f As New Form With {.Size = New Size(700, 500)}
-        Dim c As New BnetClient With {.Dock = DockStyle.Fill}
-        f.Controls.Add(c)
-        Forms.Add(f)
-        f.Show()
-        Dim cfg As New BnetClient.cConfig
-        cfg.Server = "127.0.0.1:" & Port
-        cfg.HashPath = Hashes
-        cfg.AutoReconnect = False
-        cfg.Account.Username = account
-        cfg.Account.Password = password
-        cfg.Account.HomeChannel = "Test"
-        cfg.Account.Client.Product = BnetClient.GameType.WAR3
-        c.Config = cfg
-        Assert.True(WaitFor(Function() c.gChat.IsLoaded))
-        Return c
-    End Function
-
-    Private Function Logged(text As String) As Boolean
-        SyncLock ServerLog
-            Return ServerLog.Any(Function(l) l.Contains(text))
-        End SyncLock
-    End Function
 
     <Fact>
     Public Sub War3ProfileLogsOnWithSrpAndEntersChat()
