@@ -238,8 +238,9 @@ Partial Public Class GeckoChat
         If InvokeRequired Then
             Invoke(New ToggleJoinLeave2CallBack(AddressOf ToggleJoinLeave), Enable)
         Else
-            If Not IsLoaded Then Return
+            ' Kept before the loaded check, so the page applies it once it has loaded.
             bJoinLeave = Enable
+            If Not IsLoaded Then Return
             Dim aTB As Boolean = DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).ScrollHeight - DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).ScrollTop < DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).OffsetHeight + ScrollGive
             SetCSS(sCSS)
             If aTB Then

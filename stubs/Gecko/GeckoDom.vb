@@ -2,8 +2,8 @@
 ' with no renderer: every wrapper here works on a real HTML DOM parsed by AngleSharp. Each AngleSharp node
 ' is wrapped once (so wrappers compare with Is), in the class that fits it: <html>, <input>, <table> and
 ' <style> get their own classes, every other element is a GeckoHtmlElement, and any other node a GeckoNode.
-' There is no layout engine: an element is one line high, the root element as high as the control, and
-' ScrollTop is only remembered.
+' There is no layout engine: heights come from the plain row layout in GeckoLayout.vb, the root element is as
+' high as the control and scrolls over all rows.
 Namespace Gecko
 
     ''' <summary>The kind of a node, numbered as in the DOM.</summary>
@@ -55,7 +55,10 @@ Namespace Gecko
         ''' </summary>
         Friend Sub Changed()
             Dim document As GeckoDocument = TryCast(Wrap(If(m_Node.Owner, m_Node)), GeckoDocument)
-            If document IsNot Nothing AndAlso document.Browser IsNot Nothing AndAlso document.AngleNode.Contains(m_Node) Then document.Browser.PageChanged(document)
+            If document IsNot Nothing AndAlso document.Browser IsNot Nothing AndAlso document.AngleNode.Contains(m_Node) Then
+                document.ResetLayout()
+                document.Browser.PageChanged(document)
+            End If
         End Sub
 
         Private Shared Function CreateWrapper(node As INode) As GeckoNode
@@ -261,9 +264,6 @@ Namespace Gecko
     Public Class GeckoElement
         Inherits GeckoNode
 
-        ''' <summary>The height of one line, in pixels.</summary>
-        Private Const LineHeight As Integer = 18
-
         Private m_ScrollTop As Integer
 
         Friend Sub New(element As IElement)
@@ -337,49 +337,65 @@ Namespace Gecko
             Return New GeckoElementCollection(AngleElement.GetElementsByTagName(tagName))
         End Function
 
-        ''' <summary>The last value set (0 at first); nothing is scrolled.</summary>
+        ''' <summary>How far the element is scrolled, kept between 0 and ScrollHeight - OffsetHeight; setting it repaints.</summary>
         Public Property ScrollTop As Integer
             Get
-                Return m_ScrollTop
+                Return Math.Max(0, Math.Min(m_ScrollTop, ScrollHeight - OffsetHeight))
             End Get
             Set(value As Integer)
-                m_ScrollTop = value
-                Changed()
+                m_ScrollTop = Math.Max(0, Math.Min(value, ScrollHeight - OffsetHeight))
+                Dim document As GeckoDocument = Page
+                If document IsNot Nothing Then document.Browser.PageChanged(document)
             End Set
         End Property
 
-        ''' <summary>Same as OffsetHeight: nothing overflows without layout.</summary>
+        ''' <summary>The root element's: the height of all rows, at least the control's; any other's: its OffsetHeight.</summary>
         Public ReadOnly Property ScrollHeight As Integer
             Get
-                Return BoxHeight
+                If IsRoot Then Return Math.Max(OffsetHeight, Page.Layout.Height)
+                Return OffsetHeight
             End Get
         End Property
 
-        ''' <summary>The control's client height for the root element, one line for any other.</summary>
+        ''' <summary>The control's client height for the root element; for any other, the height of the rows it holds or lies in (0 without).</summary>
         Public ReadOnly Property OffsetHeight As Integer
             Get
-                Return BoxHeight
+                Dim document As GeckoDocument = Page
+                If document Is Nothing Then Return 0
+                If IsRoot Then Return document.Browser.ClientSize.Height
+                Dim box As Rectangle? = document.Layout.Box(AngleElement)
+                Return If(box.HasValue, box.Value.Height, 0)
             End Get
         End Property
 
         ''' <summary>Same as OffsetHeight.</summary>
         Public ReadOnly Property ClientHeight As Integer
             Get
-                Return BoxHeight
+                Return OffsetHeight
             End Get
         End Property
 
-        ''' <summary>Does nothing: there is no view to scroll.</summary>
+        ''' <summary>Scrolls the root element so the element's rows start at the top (alignTop) or end at the bottom of the control.</summary>
         Public Sub ScrollIntoView(alignTop As Boolean)
+            Dim document As GeckoDocument = Page
+            If document Is Nothing Then Return
+            Dim box As Rectangle? = document.Layout.Box(AngleElement)
+            If Not box.HasValue Then Return
+            document.DocumentElement.ScrollTop = If(alignTop, box.Value.Top, box.Value.Bottom - document.Browser.ClientSize.Height)
         End Sub
 
-        Private ReadOnly Property BoxHeight As Integer
+        ''' <summary>The document when a browser shows it, else Nothing.</summary>
+        Private ReadOnly Property Page As GeckoDocument
             Get
                 Dim document As GeckoDocument = TryCast(OwnerDocument, GeckoDocument)
-                If document IsNot Nothing AndAlso document.Browser IsNot Nothing AndAlso document.AngleDocument.DocumentElement Is AngleElement Then
-                    Return document.Browser.ClientSize.Height
-                End If
-                Return LineHeight
+                If document Is Nothing OrElse document.Browser Is Nothing Then Return Nothing
+                Return document
+            End Get
+        End Property
+
+        Private ReadOnly Property IsRoot As Boolean
+            Get
+                Return Page IsNot Nothing AndAlso Page.AngleDocument.DocumentElement Is AngleElement
             End Get
         End Property
     End Class
@@ -502,6 +518,32 @@ Namespace Gecko
                 Return m_Browser
             End Get
         End Property
+
+        Private m_Layout As GeckoLayout
+
+        ''' <summary>Where the rows lie at the browser's width, laid out again after a change.</summary>
+        Friend ReadOnly Property Layout As GeckoLayout
+            Get
+                Dim width As Integer = m_Browser.ClientSize.Width
+                Dim current As GeckoLayout = m_Layout
+                If current Is Nothing OrElse current.Width <> width Then
+                    current = New GeckoLayout(AngleDocument, width)
+                    m_Layout = current
+                End If
+                Return current
+            End Get
+        End Property
+
+        Friend Sub ResetLayout()
+            m_Layout = Nothing
+        End Sub
+
+        ''' <summary>The element under a point of the control, the body where no row's text is.</summary>
+        Friend Function ElementAt(x As Integer, y As Integer) As GeckoHtmlElement
+            Dim hit As IElement = Layout.ElementAt(x, y + DocumentElement.ScrollTop)
+            If hit Is Nothing Then Return Body
+            Return DirectCast(Wrap(hit), GeckoHtmlElement)
+        End Function
 
         Friend ReadOnly Property Title As String
             Get

@@ -1,8 +1,9 @@
 ' Stand-in for the Gecko browser control (namespace Gecko): Xpcom, GeckoPreferences, GeckoWebBrowser and
 ' its DOM event arguments. A plain stand-in with no renderer: GeckoWebBrowser is an ordinary Windows Forms
-' control, and its document is a real HTML DOM parsed by AngleSharp (see GeckoDom.vb). The control paints
-' nothing of the page itself; it is repainted (Invalidate) whenever the page changes, so a subclass's OnPaint
-' can draw it.
+' control, and its document is a real HTML DOM parsed by AngleSharp (see GeckoDom.vb), laid out as plain rows
+' (GeckoLayout.vb). The control paints nothing of the page itself; it is repainted (Invalidate) whenever the page
+' changes or scrolls, so a subclass's OnPaint can draw it. Mouse events go to the element whose text is under the
+' pointer; the wheel scrolls the page.
 '
 ' How Navigate finds a page (dir = the folder given to Xpcom.Initialize):
 '   chrome://entelechy/content/X  ->  dir/chrome/content/X
@@ -92,7 +93,7 @@ Namespace Gecko
             m_ClientY = clientY
         End Sub
 
-        ''' <summary>The element the event happened on: the body (there is no hit-testing), or Nothing without a document.</summary>
+        ''' <summary>The element under the pointer (the body where no row's text is), or Nothing without a document.</summary>
         Public ReadOnly Property Target As GeckoHtmlElement
             Get
                 Return m_Target
@@ -151,8 +152,8 @@ Namespace Gecko
     End Class
 
     ''' <summary>
-    ''' The browser control. It draws nothing of the page itself; the mouse and key events of the control
-    ''' are raised again as DOM events with the body as their target.
+    ''' The browser control. It draws nothing of the page itself; the mouse events of the control are raised
+    ''' again as DOM events on the element under the pointer, the key events on the body.
     ''' </summary>
     Public Class GeckoWebBrowser
         Inherits Control
@@ -310,8 +311,17 @@ Namespace Gecko
             ElseIf e.Button = MouseButtons.Right Then
                 button = GeckoMouseButton.Right
             End If
-            Return New DomMouseEventArgs(EventTarget, button, e.X, e.Y)
+            Dim target As GeckoHtmlElement = Nothing
+            If m_Document IsNot Nothing AndAlso m_Document.DocumentElement IsNot Nothing Then target = m_Document.ElementAt(e.X, e.Y)
+            Return New DomMouseEventArgs(target, button, e.X, e.Y)
         End Function
+
+        ''' <summary>Scrolls the page by three lines of its font for each notch of the wheel.</summary>
+        Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)
+            MyBase.OnMouseWheel(e)
+            If m_Document Is Nothing OrElse m_Document.DocumentElement Is Nothing Then Return
+            m_Document.DocumentElement.ScrollTop -= e.Delta * 3 * m_Document.Layout.Font.Height \ 120
+        End Sub
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             MyBase.OnMouseDown(e)
