@@ -716,6 +716,7 @@ Partial Public Class BnetClient
                 Unread()
             Case EID_WHISPER
                 If Squelched OrElse IsFiltered(Text) Then Exit Sub
+                If ChessWhisper(User, Text) Then Exit Sub
                 If _Config.Display.WhisWin <> 2 Then gChat.AddChat(GeckoChat.ChatType.UserWhisper, User, Text)
                 ShowWhisper(User, User, Text, GeckoChat.ChatType.UserWhisper)
                 If _Config.WhisFwd.Length > 0 AndAlso Not String.Equals(_Config.WhisFwd, User, StringComparison.OrdinalIgnoreCase) Then SendMessage("/w " & _Config.WhisFwd & " <" & User & "> " & Text)

@@ -144,7 +144,7 @@ Public Class ChessBoard
 
     Private Function GetPieceIco(ByVal pColor As Color, ByVal pType As clsChess.PieceType) As Icon
         'Draw Icon from DLL
-        Dim objResources As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(Application.StartupPath & "\ChessPieces.dll")
+        Dim objResources As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(IO.Path.Combine(Application.StartupPath, "ChessPieces.dll"))
         ' Builds a resource name from size, side and piece. For example, size 32 and a white queen
         ' give "ChessPieces.I32_W_Queen.ico". Any colour other than Color.White maps to "B". If
         ' the resource is missing, the disconnect icon is shown instead.
@@ -158,7 +158,7 @@ Public Class ChessBoard
 
     Private Function GetPieceCur(ByVal pColor As Color, ByVal pType As clsChess.PieceType) As Cursor
         'Draw Icon from DLL
-        Dim objResources As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(Application.StartupPath & "\ChessPieces.dll")
+        Dim objResources As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(IO.Path.Combine(Application.StartupPath, "ChessPieces.dll"))
         Dim pieceresCur As System.IO.Stream = objResources.GetManifestResourceStream("ChessPieces." & "I" & bMySize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
         Return New Cursor(pieceresCur)
     End Function
@@ -244,10 +244,11 @@ Public Class ChessBoard
             For Each ctlOBJ As Object In pnlBoard.Controls
                 If ctlOBJ.GetType.Equals(GetType(PictureBox)) Then
                     Dim ctlPic As PictureBox = ctlOBJ
-                    ' The board is flipped by renaming, not by moving controls. Grid row 0 maps to
-                    ' 1 when playing Black and to 8 - 0 = 8 when playing White. The names come
-                    ' from grid position, so repeating this across games is stable.
-                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, pnlBoard.GetColumn(ctlPic) + 1).ToString
+                    ' The board is turned by renaming, not by moving controls. Grid row 0 maps to
+                    ' 1 when playing Black and to 8 - 0 = 8 when playing White; Black's columns run
+                    ' H to A. The names come from grid position, so repeating this across games is
+                    ' stable.
+                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, 8 - pnlBoard.GetColumn(ctlPic)).ToString
                 End If
             Next
         Else
@@ -317,7 +318,7 @@ Public Class ChessBoard
             For Each ctlOBJ As Object In pnlBoard.Controls
                 If ctlOBJ.GetType.Equals(GetType(PictureBox)) Then
                     Dim ctlPic As PictureBox = ctlOBJ
-                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, pnlBoard.GetColumn(ctlPic) + 1).ToString
+                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, 8 - pnlBoard.GetColumn(ctlPic)).ToString
                 End If
             Next
         Else
@@ -390,7 +391,7 @@ Public Class ChessBoard
             For Each ctlOBJ As Object In pnlBoard.Controls
                 If ctlOBJ.GetType.Equals(GetType(PictureBox)) Then
                     Dim ctlPic As PictureBox = ctlOBJ
-                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, pnlBoard.GetColumn(ctlPic) + 1).ToString
+                    ctlPic.Name = "pct" & New clsChess.PiecePos(pnlBoard.GetRow(ctlPic) + 1, 8 - pnlBoard.GetColumn(ctlPic)).ToString
                 End If
             Next
         Else
@@ -433,9 +434,10 @@ Public Class ChessBoard
 
     ''' <summary>
     ''' Applies the opponent's move. It returns True and hands the turn back only when MovePiece
-    ''' reports a move. On False, bMyTurn is left unchanged.
+    ''' reports a move. On False, bMyTurn is left unchanged; with no game running it is False.
     ''' </summary>
     Public Function OpponentMove(ByVal Move As String) As Boolean
+        If cChess Is Nothing Then Return False
         'Initiate Variables
         Dim ptype As clsChess.PieceType = clsChess.PieceType.Nothing
         Dim pttPos As New clsChess.PiecePos

@@ -34,6 +34,7 @@ Partial Class WhisWin
         Me.ToolStripSeparator1 = New System.Windows.Forms.MenuItem
         Me.mnuFriend = New System.Windows.Forms.MenuItem
         Me.mnuProfile = New System.Windows.Forms.MenuItem
+        Me.mnuChess = New System.Windows.Forms.MenuItem
         Me.mnuChatBox = New System.Windows.Forms.ContextMenu
         Me.mnuClearChat = New System.Windows.Forms.MenuItem
         Me.mnuAdvanced = New System.Windows.Forms.MenuItem
@@ -90,7 +91,7 @@ Partial Class WhisWin
         '
         'mnuUser
         '
-        Me.mnuUser.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuName, Me.mnuWhois, Me.mnuInfo, Me.ToolStripSeparator1, Me.mnuFriend, Me.ToolStripSeparator3, Me.mnuProfile})
+        Me.mnuUser.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuName, Me.mnuWhois, Me.mnuInfo, Me.ToolStripSeparator1, Me.mnuFriend, Me.ToolStripSeparator3, Me.mnuProfile, Me.mnuChess})
         '
         'mnuName
         '
@@ -121,6 +122,11 @@ Partial Class WhisWin
         '
         Me.mnuProfile.Index = 6
         resources.ApplyResources(Me.mnuProfile, "mnuProfile")
+        '
+        'mnuChess
+        '
+        Me.mnuChess.Index = 7
+        resources.ApplyResources(Me.mnuChess, "mnuChess")
         '
         'mnuChatBox
         '
@@ -199,6 +205,7 @@ Partial Class WhisWin
     Friend WithEvents mnuFriend As System.Windows.Forms.MenuItem
     Friend WithEvents mnuUserSpace2 As System.Windows.Forms.MenuItem
     Friend WithEvents mnuProfile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuChess As System.Windows.Forms.MenuItem
     Friend WithEvents mnuChatBox As System.Windows.Forms.ContextMenu
     Friend WithEvents mnuClearChat As System.Windows.Forms.MenuItem
     Friend WithEvents mnuAdvanced As System.Windows.Forms.MenuItem

@@ -110,6 +110,10 @@ Public Class WhisWin
     Private Sub mnuProfile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuProfile.Click
         CType(Me.Parent.Tag(0), BnetClient).GetUIProfile(CStr(mnuUser.Tag), Nothing)
     End Sub
+
+    Private Sub mnuChess_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuChess.Click
+        CType(Me.Parent.Tag(0), BnetClient).StartChess(CStr(mnuUser.Tag))
+    End Sub
 #End Region
 
 #Region " Advanced "

@@ -594,10 +594,11 @@ Public Class clsChess
                         If ((bData.ubWhite Or bData.ubBlack) And (New PiecePos(row, 6).ToBitBoard)) Then Continue For
                         If ((bData.ubWhite Or bData.ubBlack) And (New PiecePos(row, 7).ToBitBoard)) Then Continue For
                     End If
-                    ' Here only a king that is currently in check is refused castling.
+                    ' A king in check, or one passing over an attacked square, is refused castling.
                     If Not IgnoreSafety Then
                         'Check for check
                         If isInCheck(isWhite, bData, True) Then Continue For
+                        If KingThreats(bData, Not isWhite, True) And New PiecePos(row, If(col = 3, 4, 6)).ToBitBoard Then Continue For
                     End If
                     Dim ApPos As New PiecePos(row, col)
                     FieldKing_Move = FieldKing_Move Or ApPos.ToBitBoard
@@ -710,8 +711,8 @@ Public Class clsChess
                             'Get Input from User
                             Using Promote As New frmPromote(isWhite, Me.cBlackTiles, Me.cWhiteTiles, PromoteSize)
                                 ' The four DialogResult values must stay in step with what
-                                ' frmPromote returns. Cancel leaves PromoteTo as Nothing, so the
-                                ' pawn stays a pawn on the last row and Promote is not set.
+                                ' frmPromote returns. Cancel takes the move back: the board is
+                                ' left as it was and Invalid is returned.
                                 ' Because this opens a modal form, MovePiece must run on the UI
                                 ' thread.
                                 Select Case Promote.ShowDialog()
@@ -728,9 +729,8 @@ Public Class clsChess
                                         'Knight
                                         PromoteTo = PieceType.Knight
                                     Case DialogResult.Cancel
-                                        'Aborted
-                                        'Do maybe trigger abort from host? 
-                                        'even though only possible if client is current turn holder
+                                        'Aborted: the move is not made
+                                        Return MoveTypes.Invalid
                                 End Select
                             End Using
                         End If
@@ -798,9 +798,8 @@ Public Class clsChess
                                         'Knight
                                         PromoteTo = PieceType.Knight
                                     Case DialogResult.Cancel
-                                        'Aborted
-                                        'Do maybe trigger abort from host? 
-                                        'even though only possible if client is current turn holder
+                                        'Aborted: the move is not made
+                                        Return MoveTypes.Invalid
                                 End Select
                             End Using
                         End If
@@ -912,9 +911,9 @@ Public Class clsChess
 
         If DataChanged = True Then PieceData = fromData
 
-        ' Collects every legal reply of the opponent. If there is none, Checkmate is set without
-        ' looking at the Check flag. Otherwise the flags gathered in MovePiece are returned
-        ' implicitly.
+        ' Collects every legal reply of the opponent. If there is none, it is Checkmate when the
+        ' opponent is in check and a Draw (stalemate) when not. Otherwise the flags gathered in
+        ' MovePiece are returned implicitly.
         Dim PossStones As New List(Of PiecePos)
         For i As Integer = 0 To 63
             ' PiecePos(ULong) and ToBitBoard are inverse for a single bit, so ApPos.ToBitBoard is
@@ -922,7 +921,7 @@ Public Class clsChess
             Dim ApPos As New PiecePos(1UL << i)
             If ApPos.ToBitBoard And (IIf(isWhite, fromData.ubBlack, fromData.ubWhite)) Then PossStones.AddRange(GetPieceMoves(ApPos, fromData))
         Next
-        If PossStones.Count = 0 Then Return MovePiece Or MoveTypes.Checkmate
+        If PossStones.Count = 0 Then Return MovePiece Or IIf(MovePiece And MoveTypes.Check, MoveTypes.Checkmate, MoveTypes.Draw)
     End Function
     ''' <summary>
     ''' Only sets bits; callers clear the square with RemovePiece first, so it ends with one colour
@@ -1162,11 +1161,9 @@ Public Class clsChess
         If (PieceData.ubKnight And PieceData.ubWhite) > 0 Then sRetVal &= "WN:" & PosArrayToString(BitFieldToPos(PieceData.ubKnight And PieceData.ubWhite, False)) & ","
         If (PieceData.ubKnight And PieceData.ubBlack) > 0 Then sRetVal &= "BN:" & PosArrayToString(BitFieldToPos(PieceData.ubKnight And PieceData.ubBlack, False)) & ","
 
-        ' The 'u' is appended once after the whole rook list if any rook of that colour is
-        ' unmoved. StringToBoard applies it to the last square of the list only. Lists come
-        ' file-major from BitFieldToPos, so A comes before H.
-        If (PieceData.ubRook And PieceData.ubWhite) > 0 Then sRetVal &= "WR:" & PosArrayToString(BitFieldToPos(PieceData.ubRook And PieceData.ubWhite, False)) & IIf(PieceData.ubStart And (PieceData.ubRook And PieceData.ubWhite), "u", "") & ","
-        If (PieceData.ubRook And PieceData.ubBlack) > 0 Then sRetVal &= "BR:" & PosArrayToString(BitFieldToPos(PieceData.ubRook And PieceData.ubBlack, False)) & IIf(PieceData.ubStart And (PieceData.ubRook And PieceData.ubBlack), "u", "") & ","
+        ' Each unmoved rook gets its own 'u' after its square, as StringToBoard reads it.
+        If (PieceData.ubRook And PieceData.ubWhite) > 0 Then sRetVal &= "WR:" & PosArrayToString(BitFieldToPos(PieceData.ubRook And PieceData.ubWhite, False), PieceData.ubStart) & ","
+        If (PieceData.ubRook And PieceData.ubBlack) > 0 Then sRetVal &= "BR:" & PosArrayToString(BitFieldToPos(PieceData.ubRook And PieceData.ubBlack, False), PieceData.ubStart) & ","
         ' The pawn codes use a lower-case p, and StringToBoard matches them exactly as written.
         If (PieceData.ubPawn And PieceData.ubWhite) > 0 Then sRetVal &= "Wp:" & PosArrayToString(BitFieldToPos(PieceData.ubPawn And PieceData.ubWhite, False)) & ","
         If (PieceData.ubPawn And PieceData.ubBlack) > 0 Then sRetVal &= "Bp:" & PosArrayToString(BitFieldToPos(PieceData.ubPawn And PieceData.ubBlack, False)) & ","
@@ -1176,16 +1173,14 @@ Public Class clsChess
         Return sRetVal.Substring(0, sRetVal.Length - 1)
     End Function
     ''' <summary>
-    ''' Joins the positions with "+". An empty array would make Substring(0, -1) throw;
-    ''' BoardToString only passes non-empty ones.
+    ''' Joins the positions with "+", each one in Unmoved followed by 'u'. An empty array would
+    ''' make Substring(0, -1) throw; BoardToString only passes non-empty ones.
     ''' </summary>
-    Private Function PosArrayToString(pos() As PiecePos) As String
-        If pos.Length = 1 Then Return pos(0).ToString
-
+    Private Function PosArrayToString(pos() As PiecePos, Optional Unmoved As ULong = 0) As String
         Dim Erw As String = String.Empty
 
         For i As Integer = 0 To pos.Length - 1
-            Erw &= pos(i).ToString() & "+"
+            Erw &= pos(i).ToString() & IIf(Unmoved And pos(i).ToBitBoard, "u", "") & "+"
         Next
 
         Return Erw.Substring(0, Erw.Length - 1)
@@ -1345,7 +1340,7 @@ Public Class clsChess
     ''' Loads the Chess-formated savegame file.
     ''' </summary>
     ''' <param name="Path">Filename</param>
-    ''' <returns>The value of isWhite after loading.</returns>
+    ''' <returns>Whether the file held a saved game.</returns>
     Public Function LoadGame(Path As String, ByRef isWhite As Boolean, ByRef myTurn As Boolean) As Boolean
         'Could switch with color in gameplay.
         Using fs As New FileStream(Path, FileMode.Open, FileAccess.Read, FileShare.Read)
@@ -1366,10 +1361,11 @@ Public Class clsChess
                     PieceData.ubStart = br.ReadUInt64
                     PieceData.WhiteEnPassant = br.ReadUInt64
                     PieceData.BlackEnPassant = br.ReadUInt64
+                    Return True
                 End If
             End Using
         End Using
-        Return isWhite
+        Return False
     End Function
 #End Region
     Public cWhiteTiles As System.Drawing.Color

@@ -46,7 +46,11 @@ Public Class frmChessBoard
                     FLASHWINFO.uCount = 2
                     FLASHWINFO.dwTimeout = 500 '1/2 second
 
-                    NativeMethods.FlashWindowEx(FLASHWINFO)
+                    Try
+                        NativeMethods.FlashWindowEx(FLASHWINFO)
+                    Catch ex As EntryPointNotFoundException
+                        ' A host without user32's FlashWindowEx (Mono) shows the tab mark alone.
+                    End Try
                 End If
             Else
                 'Change the text properties
@@ -59,7 +63,7 @@ Public Class frmChessBoard
     End Sub
 
     ''' <summary>
-    ''' One tab per opponent, matched by case-sensitive String.Compare. A second invite from the
+    ''' One tab per opponent, matched by case-insensitive String.Compare. A second invite from the
     ''' same opponent restarts the existing board with the new colour instead of adding a tab.
     ''' </summary>
     Public Sub AddGame(ByRef UI As BnetClient, ByVal Opponent As String, ByVal asWhite As Boolean)
@@ -67,7 +71,7 @@ Public Class frmChessBoard
         For Each Page As TabPage In tbsChess.TabPages
             ' Every tab's first control is its ChessBoard. This lookup and all the others cast
             ' Controls(0) on that rule.
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 'Found game, so set the browsers focus
                 tbsChess.SelectedTab = Page
                 DirectCast(Page.Controls(0), ChessBoard).StartGame(asWhite)
@@ -146,23 +150,23 @@ Public Class frmChessBoard
     Public Sub RemoveTab(ByVal Opponent As String)
         'Check to see if the game already exists
         For Each MyTab As TabPage In tbsChess.TabPages
-            ' Case-sensitive match on the opponent name.
-            If String.Compare(Opponent, DirectCast(MyTab.Controls(0), ChessBoard).sOpponent) = 0 Then
+            ' Case-insensitive match on the opponent name, as Battle.net names are.
+            If String.Compare(Opponent, DirectCast(MyTab.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 'Found it, so delete
                 tbsChess.TabPages.Remove(MyTab)
 
                 'Delete completly from list
-                DirectCast(MyTab.Tag, BnetClient).sChessOpponents.Remove(Opponent)
+                DirectCast(MyTab.Tag, BnetClient).sChessOpponents.RemoveAll(Function(n) String.Compare(n, Opponent, True) = 0)
                 ' The tab collection has just been changed, so the loop must not continue.
                 Exit For
             End If
         Next
 
-        ' The window lives only while it holds a game, so removing the last tab closes it.
+        ' The window shows only while it holds a game, so removing the last tab hides it.
         If tbsChess.TabPages.Count = 0 Then
             'Out of tabs, get rid of the control
             tbsChess.Visible = False
-            Me.Close()
+            Me.Hide()
         End If
     End Sub
 
@@ -173,7 +177,7 @@ Public Class frmChessBoard
     Public Sub ResumeGame(ByRef UI As BnetClient, ByVal Opponent As String, Optional ByVal BoardData As String = Nothing)
         'Check to see if the game already exists
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 'Found game, so set the browsers focus
                 tbsChess.SelectedTab = Page
                 If String.IsNullOrEmpty(BoardData) Then
@@ -260,7 +264,7 @@ Public Class frmChessBoard
     Private Sub SendResumeData(ByVal Opponent As String)
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 'Found game, let's fire off the playable chess control
                 Dim MyChess As ChessBoard = Page.Controls(0)
                 Dim MyUI As BnetClient = MyChess.Tag
@@ -274,7 +278,7 @@ Public Class frmChessBoard
 
     Private Sub frmChessBoard_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Only a close started by the user asks for confirmation and can be cancelled. Any other
-        ' close resigns every game without asking.
+        ' close resigns every game in progress without asking.
         If e.CloseReason = Windows.Forms.CloseReason.UserClosing Then
             Dim HasGames As Boolean = False
             For Each Page As TabPage In tbsChess.TabPages
@@ -298,12 +302,10 @@ Public Class frmChessBoard
                     'Let's find the specific tab
                     Dim MyChess As ChessBoard = MyPage.Controls(0)
                     Dim MyDriver As BnetClient = MyChess.Tag
-                    ' The result is the opponent's win: "0-1" when we are White, "1-0" when we are
-                    ' Black.
-                    MyDriver.SendMessage("/w " & MyChess.sOpponent & " " & IIf(MyChess.MyColor = Color.White, "0-1", "1-0"))
-
-                    ' The resign text goes to every tab, but only tabs still playing are removed.
+                    ' Only games still playing are resigned. The result is the opponent's win:
+                    ' "0-1" when we are White, "1-0" when we are Black.
                     If MyChess.IsPlaying Then
+                        MyDriver.SendMessage("/w " & MyChess.sOpponent & " " & IIf(MyChess.MyColor = Color.White, "0-1", "1-0"))
                         RemoveTab(MyChess.sOpponent)
                     End If
                 Next
@@ -315,9 +317,8 @@ Public Class frmChessBoard
                 'Let's find the specific tab
                 Dim MyChess As ChessBoard = MyPage.Controls(0)
                 Dim MyDriver As BnetClient = MyChess.Tag
-                MyDriver.SendMessage("/w " & MyChess.sOpponent & " " & IIf(MyChess.MyColor = Color.White, "0-1", "1-0"))
-
                 If MyChess.IsPlaying Then
+                    MyDriver.SendMessage("/w " & MyChess.sOpponent & " " & IIf(MyChess.MyColor = Color.White, "0-1", "1-0"))
                     RemoveTab(MyChess.sOpponent)
                 End If
             Next
@@ -444,7 +445,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -474,7 +475,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -496,7 +497,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -524,7 +525,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -542,7 +543,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -567,7 +568,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For
@@ -605,7 +606,7 @@ Public Class frmChessBoard
 
         'Let's find the specific tab
         For Each Page As TabPage In tbsChess.TabPages
-            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent) = 0 Then
+            If String.Compare(Opponent, DirectCast(Page.Controls(0), ChessBoard).sOpponent, True) = 0 Then
                 MyPage = Page
                 MyChess = Page.Controls(0)
                 Exit For

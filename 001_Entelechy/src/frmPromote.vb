@@ -65,7 +65,7 @@ Public Class frmPromote
 
     Private Function GetPieceIco(ByVal pColor As Color, ByVal pType As clsChess.PieceType) As Icon
         ' ChessPieces.dll must sit in the startup folder.
-        Dim Asm = Reflection.Assembly.LoadFile(Application.StartupPath & "\ChessPieces.dll")
+        Dim Asm = Reflection.Assembly.LoadFile(IO.Path.Combine(Application.StartupPath, "ChessPieces.dll"))
         ' The resource name is built from size, colour and piece, e.g. bSize 32 with a white queen
         ' gives "ChessPieces.I32_W_Queen.ico". Any colour other than White maps to "B".
         Dim reqStreamPC As IO.Stream = Asm.GetManifestResourceStream("ChessPieces.I" & bSize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
