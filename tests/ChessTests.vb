@@ -3,8 +3,8 @@ Imports Pos = Entelechy.clsChess.PiecePos
 Imports MT = Entelechy.clsChess.MoveTypes
 
 ''' <summary>
-''' J10: chess over whispers. The rules in clsChess and its board string, then two clients on the Battle.net stand-in
-''' playing through their whispers: invited from the whisper window's user menu, the boards on frmChessBoard.
+''' J10: chess over whispers. Two clients on the Battle.net stand-in play through their whispers, invited from the whisper
+''' window's user menu, the boards on frmChessBoard; the rules themselves are in ChessRulesTests below.
 ''' </summary>
 <Collection("Program")>
 Public Class ChessTests
@@ -17,8 +17,7 @@ Public Class ChessTests
 
     Public Sub New()
         MyBase.New(BnetClient.GameType.STAR, {"Starcraft.exe", "Storm.dll", "Battle.snp"}, "alice", "secret1", "bob", "secret2")
-        Dim built As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ChessPieces.dll")
-        If Not File.Exists(Path.Combine(Application.StartupPath, "ChessPieces.dll")) Then File.Copy(built, Path.Combine(Application.StartupPath, "ChessPieces.dll"))
+        EnsurePieces()
         Entelechy.My.MyProject.Forms.frmChessBoard = Nothing
         ' Every message box the chess code shows is answered Yes (or OK) as soon as it shows.
         AddHandler Answerer.Tick, Sub()
@@ -35,6 +34,12 @@ Public Class ChessTests
                                       Next
                                   End Sub
         Answerer.Start()
+    End Sub
+
+    ''' <summary>Puts ChessPieces.dll (built beside the tests) beside the running host, where the program loads it.</summary>
+    Friend Shared Sub EnsurePieces()
+        Dim wanted As String = Path.Combine(Application.StartupPath, "ChessPieces.dll")
+        If Not File.Exists(wanted) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ChessPieces.dll"), wanted)
     End Sub
 
     Private Sub Done() Implements IDisposable.Dispose
@@ -69,48 +74,6 @@ Public Class ChessTests
         Click(mover, [to])
         Assert.False(mover.MyTurn)
         Assert.True(WaitFor(Function() other.MyTurn))
-    End Sub
-
-    Private Shared Function Setup(board As String) As clsChess
-        Dim c As New clsChess
-        c.StringToBoard(board)
-        Return c
-    End Function
-
-    Private Shared Function Move(c As clsChess, from As String, [to] As String, white As Boolean, Optional promote As clsChess.PieceType = clsChess.PieceType.Nothing) As MT
-        Return c.MovePiece(New Pos(from), New Pos([to]), True, If(white, Color.White, Color.Black), Nothing, promote)
-    End Function
-
-    <Fact>
-    Public Sub RulesCheckMateStalemateCastlingEnPassantAndPromotion()
-        Assert.Equal(MT.Move Or MT.Check, Move(Setup("WK:E1,BK:E8,WR:A1"), "A1", "A8", True))
-        Assert.Equal(MT.Invalid, Move(Setup("WK:E1,BK:E8,BR:E5,WB:E2"), "E2", "D3", True))
-        Dim c As clsChess
-        Assert.Equal(MT.Move Or MT.Check Or MT.Checkmate, Move(Setup("WK:G6,BK:H8,WQ:A7"), "A7", "G7", True))
-        Assert.Equal(MT.Move Or MT.Draw, Move(Setup("WK:F7,BK:H8,WQ:E6"), "E6", "G6", True))
-        ' Castling: refused over an attacked square (F1), allowed when nothing attacks the king's path.
-        Assert.Equal(MT.Invalid, Move(Setup("WK:E1u,WR:H1u,BK:E8,BB:A6"), "E1", "G1", True))
-        c = Setup("WK:E1u,WR:H1u,BK:E8,BB:B8")
-        Assert.Equal(MT.Move Or MT.Castle, Move(c, "E1", "G1", True))
-        Assert.Equal(clsChess.PieceType.Rook, c.GetPieceType(New Pos("F1")))
-        ' En passant removes the pawn that passed.
-        c = Setup("WK:E1,BK:E8,Wp:E5,Bp:D7")
-        Move(c, "D7", "D5", False)
-        Assert.Equal(MT.Move Or MT.Capture, Move(c, "E5", "D6", True))
-        Assert.Equal(clsChess.PieceType.Nothing, c.GetPieceType(New Pos("D5")))
-        c = Setup("WK:E1,BK:A8,Wp:G7")
-        Assert.Equal(MT.Move Or MT.Promote, Move(c, "G7", "G8", True, clsChess.PieceType.Knight))
-        Assert.Equal(clsChess.PieceType.Knight, c.GetPieceType(New Pos("G8")))
-    End Sub
-
-    <Fact>
-    Public Sub BoardStringKeepsEachRooksCastlingRight()
-        Dim c As clsChess = Setup("WK:E1u,BK:E8u,WR:A1u+H3")
-        Assert.Equal("WK:E1u,BK:E8u,WR:A1u+H3", c.BoardToString)
-        c = Setup(c.BoardToString)
-        Assert.Equal(MT.Move Or MT.Castle, Move(c, "E1", "C1", True))
-        Assert.Equal("WK:C1,BK:E8u,WR:D1+H3", c.BoardToString)
-        Assert.Equal(New clsChess().BoardToString, Setup(New clsChess().BoardToString).BoardToString)
     End Sub
 
     ' The invite from the whisper window's user menu, Fool's mate, the rematch with colours swapped, a draw agreed.
@@ -176,6 +139,63 @@ Public Class ChessTests
         Assert.Equal("bob resigned. You win!", Asked.Last)
         Assert.Empty(a.sChessOpponents)
         Assert.Empty(b.sChessOpponents)
+    End Sub
+
+End Class
+
+' The rules in clsChess and its board string.
+<Collection("Program")>
+Public Class ChessRulesTests
+
+    Private Shared Function Setup(board As String) As clsChess
+        Dim c As New clsChess
+        c.StringToBoard(board)
+        Return c
+    End Function
+
+    Private Shared Function Move(c As clsChess, from As String, [to] As String, white As Boolean, Optional promote As clsChess.PieceType = clsChess.PieceType.Nothing) As MT
+        Return c.MovePiece(New Pos(from), New Pos([to]), True, If(white, Color.White, Color.Black), Nothing, promote)
+    End Function
+
+    <Fact>
+    Public Sub RulesCheckMateStalemateCastlingEnPassantAndPromotion()
+        Assert.Equal(MT.Move Or MT.Check, Move(Setup("WK:E1,BK:E8,WR:A1"), "A1", "A8", True))
+        Assert.Equal(MT.Invalid, Move(Setup("WK:E1,BK:E8,BR:E5,WB:E2"), "E2", "D3", True))
+        Dim c As clsChess
+        Assert.Equal(MT.Move Or MT.Check Or MT.Checkmate, Move(Setup("WK:G6,BK:H8,WQ:A7"), "A7", "G7", True))
+        Assert.Equal(MT.Move Or MT.Draw, Move(Setup("WK:F7,BK:H8,WQ:E6"), "E6", "G6", True))
+        ' Castling: refused over an attacked square (F1), allowed when nothing attacks the king's path.
+        Assert.Equal(MT.Invalid, Move(Setup("WK:E1u,WR:H1u,BK:E8,BB:A6"), "E1", "G1", True))
+        c = Setup("WK:E1u,WR:H1u,BK:E8,BB:B8")
+        Assert.Equal(MT.Move Or MT.Castle, Move(c, "E1", "G1", True))
+        Assert.Equal(clsChess.PieceType.Rook, c.GetPieceType(New Pos("F1")))
+        ' En passant removes the pawn that passed.
+        c = Setup("WK:E1,BK:E8,Wp:E5,Bp:D7")
+        Move(c, "D7", "D5", False)
+        Assert.Equal(MT.Move Or MT.Capture, Move(c, "E5", "D6", True))
+        Assert.Equal(clsChess.PieceType.Nothing, c.GetPieceType(New Pos("D5")))
+        c = Setup("WK:E1,BK:A8,Wp:G7")
+        Assert.Equal(MT.Move Or MT.Promote, Move(c, "G7", "G8", True, clsChess.PieceType.Knight))
+        Assert.Equal(clsChess.PieceType.Knight, c.GetPieceType(New Pos("G8")))
+        ' Cancel in the promotion dialog takes the move back.
+        ChessTests.EnsurePieces()
+        c = Setup("WK:E1,BK:A8,Wp:G7")
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub() Application.OpenForms.OfType(Of frmPromote).FirstOrDefault?.cmdCancel.PerformClick()
+            t.Start()
+            Assert.Equal(MT.Invalid, Move(c, "G7", "G8", True))
+        End Using
+        Assert.Equal(clsChess.PieceType.Pawn, c.GetPieceType(New Pos("G7")))
+    End Sub
+
+    <Fact>
+    Public Sub BoardStringKeepsEachRooksCastlingRight()
+        Dim c As clsChess = Setup("WK:E1u,BK:E8u,WR:A1u+H3")
+        Assert.Equal("WK:E1u,BK:E8u,WR:A1u+H3", c.BoardToString)
+        c = Setup(c.BoardToString)
+        Assert.Equal(MT.Move Or MT.Castle, Move(c, "E1", "C1", True))
+        Assert.Equal("WK:C1,BK:E8u,WR:D1+H3", c.BoardToString)
+        Assert.Equal(New clsChess().BoardToString, Setup(New clsChess().BoardToString).BoardToString)
     End Sub
 
 End Class
