@@ -49,6 +49,7 @@ Partial Public Class BnetClient
 
     ''' <summary>Opens the connection from any state: an open one is closed first.</summary>
     Public Sub BNCS_Connect()
+        Reader = Nothing ' the reader of a connection closed here reports nothing
         If Client IsNot Nothing Then CloseSocket()
         UserClosed = False
         _Channel = String.Empty
@@ -134,7 +135,7 @@ Partial Public Class BnetClient
                 BeginInvoke(New PacketCallback(AddressOf HandlePacket), Data)
             Loop
         Catch ex As Exception
-            If Client Is c OrElse Client Is Nothing AndAlso Not UserClosed Then
+            If Reader Is Threading.Thread.CurrentThread AndAlso (Client Is c OrElse Client Is Nothing AndAlso Not UserClosed) Then
                 If IsHandleCreated Then BeginInvoke(New Action(Of String)(AddressOf Lost), ex.Message)
             End If
         End Try
@@ -437,6 +438,7 @@ Partial Public Class BnetClient
             Exit Sub
         End If
         SetStatus(STATUS_LOGGINGON)
+        If SendChanges() Then Exit Sub
         If LogonType = 2 Then
             SrpLogon = New SRP(_Config.Account.Username, Password)
             Dim a As New BNCSPacket(BNCS_AUTH_ACCOUNTLOGON)
@@ -525,7 +527,10 @@ Partial Public Class BnetClient
     ''' <summary>What the user chose at the bad-logon prompt.</summary>
     Private Sub gChat_BadPassResult(ByVal sender As Object, ByVal e As GeckoChat.BadPassEventArgs) Handles gChat.BadPassResult
         If Stream Is Nothing Then Exit Sub
-        If Not String.IsNullOrEmpty(e.Username) Then _Config.Account.Username = e.Username
+        If Not String.IsNullOrEmpty(e.Username) AndAlso e.Username <> _Config.Account.Username Then
+            _Config.Account.Username = e.Username
+            SaveSettings(Index, _Config)
+        End If
         Select Case e.Response
             Case 1
                 If LogonType = 2 Then
@@ -549,28 +554,14 @@ Partial Public Class BnetClient
                 SaveSettings(Index, _Config)
                 Logon(_Config.Account.Password)
             Case 5
-                Dim p As New BNCSPacket(BNCS_CHANGEPASSWORD)
-                p.InsertUInt32(ClientToken)
-                p.InsertUInt32(ServerToken)
-                p.InsertByteArray(XSHA.DoubleHashPassword(e.OldPassword, ClientToken, ServerToken))
-                p.InsertByteArray(XSHA.HashPassword(e.Password))
-                p.InsertCString(_Config.Account.Username)
-                _Config.Account.Password = e.Password
-                Send(p)
+                ChangePassword(e.OldPassword, e.Password)
             Case 4
                 BNCS_Disconnect(False)
         End Select
     End Sub
 
     Private Sub OnChangePassword(ByVal r As BNCSReader)
-        If r.ReadUInt32 = 1 Then
-            SaveSettings(Index, _Config)
-            gChat.AddChat(GeckoChat.ChatType.ServiceSuccess, My.Resources.PROTOCOL_BNCS, "Password changed.")
-            Logon(_Config.Account.Password)
-        Else
-            gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The password could not be changed.")
-            BNCS_Disconnect(False)
-        End If
+        PasswordChanged(r.ReadUInt32 = 1, String.Empty)
     End Sub
 
     Private Sub EnterChat()
@@ -622,6 +613,8 @@ Partial Public Class BnetClient
                 Case BNCS_AUTH_ACCOUNTLOGON : OnAuthAccountLogon(r)
                 Case BNCS_AUTH_ACCOUNTLOGONPROOF : OnAuthAccountLogonProof(r)
                 Case BNCS_CHANGEPASSWORD : OnChangePassword(r)
+                Case BNCS_AUTH_ACCOUNTCHANGE : OnAuthAccountChange(r)
+                Case BNCS_AUTH_ACCOUNTCHANGEPROOF : OnAuthAccountChangeProof(r)
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)
                 Case BNCS_SETEMAIL : OnSetEmail()

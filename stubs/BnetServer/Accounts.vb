@@ -2,7 +2,8 @@
 ' per account: name, a tab, and the 40 hex digits of XSHA.HashPassword(password) (the client lower-cases
 ' the password and hashes its Latin-1 bytes with the broken SHA-1; empty for an account made by 0x52),
 ' then for the SRP log-on of WAR3/W3XP a tab, the 64 hex digits of the salt, a tab and the 64 of the
-' verifier (absent in older lines: such an account has no SRP log-on). Names are matched case-insensitively.
+' verifier (absent in older lines: such an account has no SRP log-on; both empty for an account made by 0x3D),
+' then a tab and the account's e-mail address (absent in older lines: none). Names are matched case-insensitively.
 
 ''' <summary>
 ''' The accounts, loaded from the file at start and written back on every change. Thread-safe.
@@ -22,6 +23,8 @@ Public Class AccountStore
     Private ReadOnly m_Names As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     ' Account name -> {SRP salt, SRP verifier} (32 bytes each), for the accounts that have them.
     Private ReadOnly m_Srp As New Dictionary(Of String, Byte()())(StringComparer.OrdinalIgnoreCase)
+    ' Account name -> e-mail address, for the accounts that have one.
+    Private ReadOnly m_EMail As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
 
     Public Sub New(ByVal Path As String)
         m_Path = Path
@@ -36,6 +39,7 @@ Public Class AccountStore
             m_Hashes(parts(0)) = hash
             m_Names(parts(0)) = parts(0)
             If srp IsNot Nothing Then m_Srp(parts(0)) = srp
+            If parts.Length > 4 AndAlso parts(4).Trim.Length > 0 Then m_EMail(parts(0)) = parts(4).Trim
         Next
     End Sub
 
@@ -95,22 +99,55 @@ Public Class AccountStore
     End Function
 
     ''' <summary>
-    ''' Replaces the password hash of an existing account, and its SRP salt and verifier (a change by 0x31,
-    ''' which gives none, drops the old ones: they belong to the old password), and rewrites the file.
+    ''' Replaces the password hash of an existing account (0x31), and its SRP salt and verifier when given (--add),
+    ''' and rewrites the file.
     ''' </summary>
     Public Function SetHash(ByVal Name As String, ByVal PasswordHash As Byte(), Optional ByVal Srp As Byte()() = Nothing) As Boolean
         SyncLock m_Lock
             If Not m_Hashes.ContainsKey(Name) Then Return False
             m_Hashes(Name) = PasswordHash
-            If Srp IsNot Nothing Then m_Srp(Name) = Srp Else m_Srp.Remove(Name)
-            Dim sb As New StringBuilder
-            For Each k As String In m_Hashes.Keys
-                sb.Append(Line(k))
-            Next
-            File.WriteAllText(m_Path, sb.ToString)
+            If Srp IsNot Nothing Then m_Srp(Name) = Srp
+            Save()
         End SyncLock
         Return True
     End Function
+
+    ''' <summary>Replaces the SRP salt and verifier of an account that has them (0x56), keeping its hash, and rewrites the file.</summary>
+    Public Function SetSrp(ByVal Name As String, ByVal Srp As Byte()()) As Boolean
+        SyncLock m_Lock
+            If Not m_Srp.ContainsKey(Name) Then Return False
+            m_Srp(Name) = Srp
+            Save()
+        End SyncLock
+        Return True
+    End Function
+
+    ''' <summary>The account's e-mail address, "" when it has none.</summary>
+    Public Function GetEMail(ByVal Name As String) As String
+        SyncLock m_Lock
+            If m_EMail.ContainsKey(Name) Then Return m_EMail(Name)
+            Return String.Empty
+        End SyncLock
+    End Function
+
+    ''' <summary>Sets the e-mail address of an existing account and rewrites the file.</summary>
+    Public Function SetEMail(ByVal Name As String, ByVal EMail As String) As Boolean
+        SyncLock m_Lock
+            If Not m_Hashes.ContainsKey(Name) Then Return False
+            m_EMail(Name) = EMail
+            Save()
+        End SyncLock
+        Return True
+    End Function
+
+    ''' <summary>Writes every account to the file. Call under m_Lock.</summary>
+    Private Sub Save()
+        Dim sb As New StringBuilder
+        For Each k As String In m_Hashes.Keys
+            sb.Append(Line(k))
+        Next
+        File.WriteAllText(m_Path, sb.ToString)
+    End Sub
 
     ''' <summary>
     ''' What the client sends in 0x3A and 0x31: XSHA.DoubleHashPassword(password, client token, server
@@ -127,7 +164,12 @@ Public Class AccountStore
     ''' <summary>The file line of an account. Call under m_Lock.</summary>
     Private Function Line(ByVal Name As String) As String
         Dim text As String = m_Names(Name) & ControlChars.Tab & If(m_Hashes(Name) Is Nothing, "", ToHex(m_Hashes(Name)))
-        If m_Srp.ContainsKey(Name) Then text &= ControlChars.Tab & ToHex(m_Srp(Name)(0)) & ControlChars.Tab & ToHex(m_Srp(Name)(1))
+        If m_Srp.ContainsKey(Name) Then
+            text &= ControlChars.Tab & ToHex(m_Srp(Name)(0)) & ControlChars.Tab & ToHex(m_Srp(Name)(1))
+        ElseIf m_EMail.ContainsKey(Name) Then
+            text &= ControlChars.Tab & ControlChars.Tab
+        End If
+        If m_EMail.ContainsKey(Name) Then text &= ControlChars.Tab & m_EMail(Name)
         Return text & ControlChars.Lf
     End Function
 

@@ -2,7 +2,8 @@
 ' (0x01 chat, 0x02 file transfer); chat messages go through HandleMessage's Select Case, one handler
 ' per message id. Log-on: 0x50 AUTH_INFO, 0x51 AUTH_CHECK (accepted unchecked), 0x3A LOGONRESPONSE2
 ' (password hash, logon type 0) or 0x53/0x54 (SRP, logon type 2, WAR3/W3XP), account creation (0x3D,
-' 0x52) and password change. Chat is in ClientSession.Chat.vb.
+' 0x52) and password change (0x31; the SRP change and e-mail are in ClientSession.Account.vb). Chat is in
+' ClientSession.Chat.vb.
 
 Partial Public Class ClientSession
     Private ReadOnly m_State As ServerState
@@ -134,15 +135,16 @@ Partial Public Class ClientSession
                 OnAuthAccountLogonProof(r)
             Case BNCS_CHANGEPASSWORD
                 OnChangePassword(r)
+            Case BNCS_AUTH_ACCOUNTCHANGE
+                OnAuthAccountChange(r)
+            Case BNCS_AUTH_ACCOUNTCHANGEPROOF
+                OnAuthAccountChangeProof(r)
             Case BNCS_RESETPASSWORD
-                Dim account As String = r.ReadString
-                Log("password reset asked for " & account & " (" & r.ReadString & "), ignored")
+                OnResetPassword(r)
             Case BNCS_SETEMAIL
-                Log("e-mail of " & Who & " set to " & r.ReadString & ", ignored")
+                OnSetEMail(r)
             Case BNCS_CHANGEEMAIL
-                Dim account As String = r.ReadString
-                r.ReadString()
-                Log("e-mail of " & account & " changed to " & r.ReadString & ", ignored")
+                OnChangeEMail(r)
             Case BNCS_ENTERCHAT, BNCS_GETCHANNELLIST, BNCS_JOINCHANNEL, BNCS_CHATCOMMAND, BNCS_LEAVECHAT
                 If m_Account.Length = 0 Then
                     Log("message 0x" & ID.ToString("X2") & " from " & m_Peer & " before log-on, ignored")
@@ -284,6 +286,7 @@ Partial Public Class ClientSession
         Dim p As New PacketWriter(BNCS_LOGONRESPONSE2)
         p.WriteUInt32(status)
         Send(p)
+        If status = 0 Then AskEMail()
     End Sub
 
     ''' <summary>0x3D: 0 created, 2 bad characters, 4 exists, 6 too short; suggestion "".</summary>
@@ -355,5 +358,6 @@ Partial Public Class ClientSession
         p.WriteBytes(If(m2, New Byte(19) {}))
         p.WriteString(String.Empty)
         Send(p)
+        If m2 IsNot Nothing Then AskEMail()
     End Sub
 End Class
