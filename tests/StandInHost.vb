@@ -10,6 +10,7 @@ Public MustInherit Class StandInHost
 
     Protected ReadOnly Server As Process
     Protected ReadOnly Port As Integer
+    Protected ReadOnly AccountsPath As String
     Private ReadOnly Product As BnetClient.GameType
     Private ReadOnly Hashes As String
     Private ReadOnly Forms As New List(Of Form)
@@ -33,6 +34,7 @@ Public MustInherit Class StandInHost
         Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
         listener.Stop()
         Dim accountsFile As String = Path.Combine(dir, "accounts.txt")
+        AccountsPath = accountsFile
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BnetServer.exe")
         For i As Integer = 0 To Accounts.Length - 2 Step 2
             Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --add {Accounts(i)} {Accounts(i + 1)} ""{accountsFile}""") With {.UseShellExecute = False}).WaitForExit()

@@ -93,6 +93,7 @@ Partial Public Class BnetClient
         Client = Nothing
         Stream = Nothing
         If c IsNot Nothing Then c.Close()
+        CloseRealm()
         tmrKeepAlive.Stop()
         SendQueue.Clear()
     End Sub
@@ -565,10 +566,11 @@ Partial Public Class BnetClient
     End Sub
 
     Private Sub EnterChat()
+        If JoinRealm() Then Exit Sub
         SetStatus(STATUS_ENTERING)
         Dim p As New BNCSPacket(BNCS_ENTERCHAT)
         p.InsertCString(_Config.Account.Username)
-        p.InsertCString(If(_Config.Account.Client.Product = GameType.DRTL OrElse _Config.Account.Client.Product = GameType.DSHR, _Config.Account.StatString, String.Empty))
+        p.InsertCString(If(RealmStat.Length > 0, RealmStat, If(_Config.Account.Client.Product = GameType.DRTL OrElse _Config.Account.Client.Product = GameType.DSHR, _Config.Account.StatString, String.Empty)))
         Send(p)
     End Sub
 
@@ -614,6 +616,8 @@ Partial Public Class BnetClient
                 Case BNCS_AUTH_ACCOUNTLOGONPROOF : OnAuthAccountLogonProof(r)
                 Case BNCS_CHANGEPASSWORD : OnChangePassword(r)
                 Case BNCS_AUTH_ACCOUNTCHANGE : OnAuthAccountChange(r)
+                Case BNCS_QUERYREALMS2 : OnQueryRealms2(r)
+                Case BNCS_LOGONREALMEX : OnLogonRealmEx(r)
                 Case BNCS_AUTH_ACCOUNTCHANGEPROOF : OnAuthAccountChangeProof(r)
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)

@@ -68,7 +68,7 @@ Partial Public Class ClientSession
     ''' <summary>0x0A: unique name, statstring (the product code's bytes when none was sent), account.</summary>
     Private Sub OnEnterChat(ByVal r As PacketReader)
         r.ReadString() ' account name as the client knows it: the logged-on one is used
-        Dim statString As String = r.ReadString
+        Dim statString As String = RealmChecked(r.ReadString)
         If statString.Length = 0 Then statString = StrReverse(CodeText(m_Product))
         SyncLock m_State.SyncRoot
             If m_UniqueName.Length = 0 Then

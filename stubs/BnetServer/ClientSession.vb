@@ -145,6 +145,10 @@ Partial Public Class ClientSession
                 OnSetEMail(r)
             Case BNCS_CHANGEEMAIL
                 OnChangeEMail(r)
+            Case BNCS_QUERYREALMS2
+                OnQueryRealms2()
+            Case BNCS_LOGONREALMEX
+                OnLogonRealmEx(r)
             Case BNCS_ENTERCHAT, BNCS_GETCHANNELLIST, BNCS_JOINCHANNEL, BNCS_CHATCOMMAND, BNCS_LEAVECHAT
                 If m_Account.Length = 0 Then
                     Log("message 0x" & ID.ToString("X2") & " from " & m_Peer & " before log-on, ignored")

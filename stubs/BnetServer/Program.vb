@@ -1,7 +1,8 @@
 ' Stand-in for the Battle.net chat server: the program. Listens on 127.0.0.1 only and serves each
 ' connection on its own thread (ClientSession). Usage:
-'   BnetServer.exe [port] [accounts-file]              serve (port 6112, ./accounts.txt by default)
+'   BnetServer.exe [port] [accounts-file] [realm-port]  serve (port 6112, ./accounts.txt; the realm on a free port by default)
 '   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
+'   BnetServer.exe --char name character [accounts-file] add a Diablo II realm character to an account
 
 Module Program
 
@@ -10,17 +11,25 @@ Module Program
 
     Function Main(ByVal args As String()) As Integer
         If args.Length > 0 AndAlso args(0) = "--add" Then Return AddAccount(args)
+        If args.Length > 2 AndAlso args(0) = "--char" Then
+            Realm.AddCharacter(If(args.Length > 3, args(3), DefaultAccounts), args(1), args(2))
+            Return 0
+        End If
 
         Dim port As Integer = DefaultPort
         Dim accountsFile As String = DefaultAccounts
         If args.Length > 0 AndAlso Not Integer.TryParse(args(0), port) Then
-            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file]" & vbLf &
+            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file] [realm-port]" & vbLf &
                                     "       BnetServer.exe --add name password [accounts-file]")
             Return 2
         End If
         If args.Length > 1 Then accountsFile = args(1)
+        Dim realmPort As Integer = 0
+        If args.Length > 2 Then Integer.TryParse(args(2), realmPort)
 
         Dim state As New ServerState(New AccountStore(accountsFile))
+        state.Realm = New Realm(realmPort, accountsFile)
+        Log("realm " & state.Realm.Title & " on 127.0.0.1:" & state.Realm.Port)
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()
         Log("listening on 127.0.0.1:" & port & " (" & state.Accounts.Count & " accounts in " & accountsFile & ")")
@@ -73,6 +82,7 @@ End Module
 ''' </summary>
 Public Class ServerState
     Public ReadOnly Accounts As AccountStore
+    Public Realm As Realm
     Public ReadOnly SyncRoot As New Object
     ''' <summary>The sessions that entered chat (have a unique name).</summary>
     Public ReadOnly Users As New List(Of ClientSession)
