@@ -73,6 +73,7 @@ Public Class AccountToolsTests
         Submit(a.gChat, "cmdSetEMail", "txtEMail", "new@example.org")
         Assert.True(WaitFor(Function() Logged("change e-mail of alice to new@example.org: changed")))
         Assert.Equal("new@example.org", a.Config.Account.EMail)
+        Assert.EndsWith(vbTab & "new@example.org", File.ReadAllText(AccountsPath).TrimEnd())
         a.Config.Account.Change.PassReset = True
         a.BNCS_Connect()
         Assert.True(WaitFor(Function() Logged("password reset alice (new@example.org) from")))
