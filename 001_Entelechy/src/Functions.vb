@@ -150,14 +150,19 @@ Public Module Functions
         Return Date.FromFileTime(CLng((CULng(High) << 32) Or Low))
     End Function
 
-    ''' <summary>Writes the chat help (page 0: the commands) into a client's chat view.</summary>
+    ''' <summary>Writes a page of the chat help (the commands the server takes, eight a page; page 0 first) into a client's chat view.</summary>
     Public Sub ShowHelp(ByVal Client As BnetClient, ByVal Page As Integer)
-        Dim Lines() As String = {"/w <user> <text> (/m): whisper a user", "/me <text> (/emote): emote",
-                                 "/join <channel>: join a channel", "/f a|r|l <user>: add, remove or list friends",
-                                 "/whois <user>, /whoami: where a user is", "/away [text]: toggle away",
-                                 "/ignore <user>, /unignore <user>: squelch a user", "/time: the server's time"}
-        Client.gChat.AddChat(GeckoChat.ChatType.HelpInfo, "Help", "Chat commands:")
-        For Each Line As String In Lines
+        Const PageSize As Integer = 8
+        Dim Lines() As String = {"/join <channel> (/j): join a channel", "/w <user> <text> (/m, /whisper, /msg): whisper a user",
+                                 "/me <text> (/emote): emote", "/whois <user> (/where, /whereis): where a user is",
+                                 "/whoami: who and where you are", "/time: the server's time"}
+        Dim Pages As Integer = (Lines.Length + PageSize - 1) \ PageSize
+        If Page < 0 OrElse Page >= Pages Then
+            Client.gChat.AddChat(GeckoChat.ChatType.HelpInfo, "Help", "There is no help page " & (Page + 1) & "; pages 1 to " & Pages & ".")
+            Exit Sub
+        End If
+        Client.gChat.AddChat(GeckoChat.ChatType.HelpInfo, "Help", "Chat commands (page " & (Page + 1) & " of " & Pages & "):")
+        For Each Line As String In Lines.Skip(Page * PageSize).Take(PageSize)
             Client.gChat.AddChat(GeckoChat.ChatType.HelpInfo, "Help", Line)
         Next
     End Sub

@@ -55,6 +55,8 @@ Public Class frmMain
             tmrTrayRefresh.Enabled = False
             tmrUpdate.Enabled = False
         Finally
+            ' Disposed here, on the UI thread: left to its finalizer, the icon's window goes from another thread.
+            trayIcon.Dispose()
             Application.Exit()
         End Try
     End Sub
@@ -421,6 +423,7 @@ Public Class frmMain
 
     Public Sub RemoveProfile(ByVal ProfileID As Integer)
         Dim vgui As BnetClient = tbsProfiles.TabPages.Item(ProfileID).Tag
+        Dim config As BnetClient.cConfig = vgui.Config
         RemovePreviewBitmap(tbsProfiles.TabPages.Item(ProfileID))
         vgui.Terminate()
         tbsProfiles.TabPages.Item(ProfileID).Controls.Remove(vgui)
@@ -429,7 +432,15 @@ Public Class frmMain
         tbsProfiles.TabPages.Item(ProfileID).Tag = Nothing
         tbsProfiles.TabPages.Remove(tbsProfiles.TabPages.Item(ProfileID))
         RemoveSettings(ProfileID)
+        If cfgProfiles IsNot Nothing AndAlso ProfileID <= UBound(cfgProfiles) AndAlso cfgProfiles(ProfileID) Is config Then cfgProfiles = cfgProfiles.Where(Function(c, k) k <> ProfileID).ToArray
+        ReindexProfiles()
         tbsProfiles.Visible = tbsProfiles.TabPages.Count > 0
+    End Sub
+    ''' <summary>Gives each client its tab's place as Index again, after a tab moved or went.</summary>
+    Private Sub ReindexProfiles()
+        For i As Integer = 0 To tbsProfiles.TabCount - 1
+            DirectCast(tbsProfiles.TabPages(i).Tag, BnetClient).Index = i
+        Next
     End Sub
     Public Sub LoadProfiles(Optional ByVal withSplashUpdates As Boolean = False)
         Dim bUp As Boolean
@@ -667,12 +678,14 @@ Public Class frmMain
     Private Sub tbsProfiles_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbsProfiles.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right And tbsProfiles.TabCount > 0 Then
             tbsProfiles.Refresh()
+            selProfile = -1
             For i As Integer = 0 To tbsProfiles.TabCount - 1
                 If tbsProfiles.GetTabRect(i).Contains(e.Location) Then
                     selProfile = i
                     Exit For
                 End If
             Next
+            If selProfile = -1 Then Exit Sub
             Dim ubni As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
             If ubni.Status > 1 Then
                 mnuTabConnect.Enabled = True
@@ -703,30 +716,14 @@ Public Class frmMain
             End If
             If selProfile = -1 Then Exit Sub
             If Not selProfile = dropIndex Then
+                ' The tab is taken out and put back at its new place (on Mono the TabPages(i) setter throws "Not a child control"), then
+                ' the file, cfgProfiles and each client's Index follow the tabs.
+                Dim originalTab As TabPage = tbsProfiles.TabPages(selProfile)
+                tbsProfiles.TabPages.Remove(originalTab)
+                tbsProfiles.TabPages.Insert(dropIndex, originalTab)
                 InsertSettings(selProfile, dropIndex)
-                If selProfile < dropIndex Then
-                    Dim originalTab As TabPage = tbsProfiles.TabPages(selProfile)
-                    For i As Integer = selProfile To dropIndex - 1
-                        For Each kTab As TabPage In tbsProfiles.TabPages
-                            If tbsProfiles.TabPages.IndexOf(kTab) = i + 1 Then
-                                tbsProfiles.TabPages(i) = kTab
-                                Exit For
-                            End If
-                        Next
-                    Next
-                    tbsProfiles.TabPages(dropIndex) = originalTab
-                ElseIf selProfile > dropIndex Then
-                    Dim originalTab As TabPage = tbsProfiles.TabPages(selProfile)
-                    For i As Integer = selProfile - 1 To dropIndex Step -1
-                        For Each kTab As TabPage In tbsProfiles.TabPages
-                            If tbsProfiles.TabPages.IndexOf(kTab) = i Then
-                                tbsProfiles.TabPages(i + 1) = kTab
-                                Exit For
-                            End If
-                        Next
-                    Next
-                    tbsProfiles.TabPages(dropIndex) = originalTab
-                End If
+                cfgProfiles = tbsProfiles.TabPages.Cast(Of TabPage).Select(Function(t) DirectCast(t.Tag, BnetClient).Config).ToArray
+                ReindexProfiles()
                 tbsProfiles.SelectedIndex = dropIndex
                 tmrTrayRefresh.Tag = New Object() {"Refresh", IntPtr.Zero}
                 tmrTrayRefresh.Enabled = True
