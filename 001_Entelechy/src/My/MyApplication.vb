@@ -141,7 +141,9 @@ Namespace My
             End With
             ErrorForm.AcceptButton = ReportBox
             ErrorForm.CancelButton = IgnoreBox
-            My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Hand)
+            ' Mono plays through ALSA; with no sound card its stand-in device never finishes the sound, and the
+            ' player thread spins at full load, so the sound is played only where there is a card.
+            If Environment.OSVersion.Platform <> PlatformID.Unix OrElse IO.Directory.Exists("/dev/snd") Then My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Hand)
             ' Enter gives OK (report) and Escape gives Ignore. Closing the window from the title
             ' bar gives Cancel, which keeps the application running.
             Select Case ErrorForm.ShowDialog
