@@ -153,8 +153,8 @@ Public Module Functions
     ''' <summary>Writes a page of the chat help (the commands the server takes, eight a page; page 0 first) into a client's chat view.</summary>
     Public Sub ShowHelp(ByVal Client As BnetClient, ByVal Page As Integer)
         Const PageSize As Integer = 8
-        Dim Lines() As String = {"/join <channel> (/j): join a channel", "/w <user> <text> (/m, /whisper, /msg): whisper a user",
-                                 "/me <text> (/emote): emote", "/whois <user> (/where, /whereis): where a user is",
+        Dim Lines() As String = {"/join channel (/j): join a channel", "/w name text (/m, /whisper, /msg): whisper a user",
+                                 "/me text (/emote): emote", "/whois name (/where, /whereis): where a user is",
                                  "/whoami: who and where you are", "/time: the server's time"}
         Dim Pages As Integer = (Lines.Length + PageSize - 1) \ PageSize
         If Page < 0 OrElse Page >= Pages Then

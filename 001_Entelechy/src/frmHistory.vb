@@ -56,5 +56,6 @@ Public Class frmHistory
             If Plain.Length > 0 Then Lines.Add(Plain)
         Next
         txtLog.Text = String.Join(vbCrLf, Lines)
+        txtLog.Select(0, 0)
     End Sub
 End Class

@@ -50,7 +50,7 @@ Partial Class frmRefresher
         'pnlAdd
         '
         Me.pnlAdd.AutoSize = True
-        Me.pnlAdd.Controls.AddRange(New System.Windows.Forms.Control() {Me.txtAccount, Me.txtPassword, Me.cmbProduct, Me.cmbGateway, Me.cmdAdd, Me.cmdRemove, Me.cmdRefresh})
+        Me.pnlAdd.Controls.AddRange(New System.Windows.Forms.Control() {Label("Account"), Me.txtAccount, Label("Password"), Me.txtPassword, Label("Product"), Me.cmbProduct, Label("Gateway"), Me.cmbGateway, Me.cmdAdd, Me.cmdRemove, Me.cmdRefresh})
         Me.pnlAdd.Dock = System.Windows.Forms.DockStyle.Top
         Me.pnlAdd.Name = "pnlAdd"
         Me.txtAccount.Name = "txtAccount"
@@ -94,6 +94,10 @@ Partial Class frmRefresher
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+
+    Private Shared Function Label(ByVal Text As String) As System.Windows.Forms.Label
+        Return New System.Windows.Forms.Label With {.Text = Text, .AutoSize = True, .Margin = New System.Windows.Forms.Padding(3, 7, 0, 0)}
+    End Function
 
     Friend WithEvents lvAccounts As System.Windows.Forms.ListView
     Friend WithEvents colAccount As System.Windows.Forms.ColumnHeader
