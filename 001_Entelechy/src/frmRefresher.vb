@@ -61,6 +61,7 @@ Public Class frmRefresher
     Private Sub cmdRemove_Click(sender As Object, e As EventArgs) Handles cmdRemove.Click
         If lvAccounts.SelectedIndices.Count = 0 Then Exit Sub
         Dim i As Integer = lvAccounts.SelectedIndices(0)
+        EndClients()
         Usernames = Without(Usernames, i)
         Passwords = Without(Passwords, i)
         Prods = Without(Prods, i)
