@@ -70,9 +70,11 @@ Partial Class frmRefresher
         Me.cmdRefresh.Name = "cmdRefresh"
         Me.cmdRefresh.Text = "Refresh"
         '
-        'pnlClients (the clients logging on, the selected account's on top)
+        'pnlClients (the clients logging on, the selected account's on top; shown only: a refresher account is no
+        'profile, so its chat's prompts are not answered here)
         '
         Me.pnlClients.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlClients.Enabled = False
         Me.pnlClients.Name = "pnlClients"
         '
         'tmrRefresh
