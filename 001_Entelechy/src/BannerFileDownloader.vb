@@ -154,7 +154,7 @@ Public Class BannerFileDownloader
                             Dim SOCKSVersion As Byte = SOCKSReader.ReadByte
                             Dim SOCKSResult As Byte = SOCKSReader.ReadByte
                             Dim SOCKSPort() As Byte = SOCKSReader.ReadByteArray(2)
-                            Dim SOCKSIPAddress() As Byte = SOCKSReader.ReadByteArray(2)
+                            Dim SOCKSIPAddress() As Byte = SOCKSReader.ReadByteArray(4)
                             Select Case SOCKSResult
                                 Case 90 'Host Approved Connection
                                     'Do nothing and carry on as normal.
@@ -378,21 +378,23 @@ Public Class BannerFileDownloader
                 If Not C_Resume And My.Computer.FileSystem.FileExists(C_FileName) Then
                     My.Computer.FileSystem.DeleteFile(C_FileName)
                 End If
-                ' Each chunk is appended as it arrives. The loop ends only when the file exists at
-                ' exactly C_FileSize bytes, on a disconnect, or on a write error.
-                Do
+                ' LocalFileName must contain a backslash, because the directory is taken as
+                ' everything before the last one. The file is made before the loop, so an empty one
+                ' is complete at once.
+                If Not My.Computer.FileSystem.DirectoryExists(C_FileName.Substring(0, C_FileName.LastIndexOf("\"))) Then
+                    My.Computer.FileSystem.CreateDirectory(C_FileName.Substring(0, C_FileName.LastIndexOf("\")))
+                End If
+                My.Computer.FileSystem.WriteAllBytes(C_FileName, New Byte() {}, True)
+                ' Each chunk is appended as it arrives, never past C_FileSize. The loop ends when the
+                ' file holds C_FileSize bytes, on a disconnect, or on a write error.
+                Do While My.Computer.FileSystem.GetFileInfo(C_FileName).Length < C_FileSize
                     System.Threading.Thread.Sleep(10)
                     If Not FTPClient.Client.Connected Then
                         Return False
                     End If
                     If FTPClient.Available > 0 Then
-                        ReDim tmpBuffer(FTPClient.Available - 1)
+                        ReDim tmpBuffer(CInt(Math.Min(FTPClient.Available, C_FileSize - My.Computer.FileSystem.GetFileInfo(C_FileName).Length)) - 1)
                         FTPClient.Client.Receive(tmpBuffer)
-                        ' LocalFileName must contain a backslash, because the directory is taken
-                        ' as everything before the last one.
-                        If Not My.Computer.FileSystem.DirectoryExists(C_FileName.Substring(0, C_FileName.LastIndexOf("\"))) Then
-                            My.Computer.FileSystem.CreateDirectory(C_FileName.Substring(0, C_FileName.LastIndexOf("\")))
-                        End If
                         Try
                             My.Computer.FileSystem.WriteAllBytes(C_FileName, tmpBuffer, True)
                         Catch ex As Exception
@@ -401,8 +403,11 @@ Public Class BannerFileDownloader
                             End If
                             Return False
                         End Try
+                    ElseIf FTPClient.Client.Poll(0, SelectMode.SelectRead) AndAlso FTPClient.Available = 0 Then
+                        ' Readable with nothing to read: the server has closed the connection.
+                        Return False
                     End If
-                Loop While Not My.Computer.FileSystem.FileExists(C_FileName) OrElse (My.Computer.FileSystem.GetFileInfo(C_FileName).Length <> C_FileSize)
+                Loop
                 ' The stamp is applied only after the full size has been written, so a partial
                 ' file keeps its own write time.
                 My.Computer.FileSystem.GetFileInfo(C_FileName).LastWriteTime = C_FileTime

@@ -220,12 +220,6 @@ Public Class BnetClient
     Public Sub BNCS_WARCRAFTGENERAL_Send(ByVal Request As Byte, ByVal Value As UInteger)
     End Sub
 
-    Public Sub ReadyBan()
-    End Sub
-
-    Public Sub GetBanned()
-    End Sub
-
     ''' <summary>Applies the colours and font of the chat sheet's body to the send box, the user list and the client.</summary>
     Public Sub ParseCSS()
         Dim CSS As New clsCSS(If(String.IsNullOrEmpty(_Config.Display.UI.CustomCSS), DefaultCSS, _Config.Display.UI.CustomCSS))

@@ -52,7 +52,7 @@ Public Module CookieJar
     ''' <param name="Timestamp">The reference to be updated with the creation timestamp (in Unix Time) of this cookie</param>
     ''' <param name="CookieName">The name of the cookie to find/eat</param>
     ''' <param name="CookieValue">The reference to the value to be updated with the information stored in this cookie</param>
-    Public Sub EatCookie(ByRef ID As Integer, ByRef Timestamp As UInteger, ByVal CookieName As String, ByRef CookieValue As String)
+    Public Sub EatCookie(ByRef ID As UInteger, ByRef Timestamp As UInteger, ByVal CookieName As String, ByRef CookieValue As String)
         If My.Computer.FileSystem.FileExists(AppData & "\CookieJar.xml") Then
             Dim CookieJar As XElement = XElement.Load(AppData & "\CookieJar.xml")
             Dim Cookies As XElement = CookieJar
@@ -62,9 +62,7 @@ Public Module CookieJar
                 Dim xCookie As XElement = (From xFind As XElement In Cookies.Elements Where CType(xFind.Attribute("NAME"), String) = CookieName Select xFind).FirstOrDefault
                 ' If nothing is found, the ByRef arguments keep the caller's values.
                 If xCookie IsNot Nothing Then
-                    ' IDs are saved as UInteger but read as Integer, so a stored ID above
-                    ' 2147483647 makes this conversion throw.
-                    If xCookie.Attribute("ID") IsNot Nothing Then ID = CType(xCookie.Attribute("ID").Value, Integer)
+                    If xCookie.Attribute("ID") IsNot Nothing Then ID = CType(xCookie.Attribute("ID").Value, UInteger)
                     If xCookie.Attribute("TIME") IsNot Nothing Then Timestamp = CType(xCookie.Attribute("TIME").Value, UInteger)
                     If xCookie.Attribute("VALUE") IsNot Nothing Then CookieValue = xCookie.Attribute("VALUE").Value
                 End If

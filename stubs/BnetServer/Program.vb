@@ -1,6 +1,6 @@
 ' Stand-in for the Battle.net chat server: the program. Listens on 127.0.0.1 only and serves each
 ' connection on its own thread (ClientSession). Usage:
-'   BnetServer.exe [port] [accounts-file]              serve (port 6112, ./accounts.txt by default)
+'   BnetServer.exe [port] [accounts-file] [files-folder]  serve (port 6112, ./accounts.txt by default; files: ClientSession.Files.vb)
 '   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
 
 Module Program
@@ -14,7 +14,7 @@ Module Program
         Dim port As Integer = DefaultPort
         Dim accountsFile As String = DefaultAccounts
         If args.Length > 0 AndAlso Not Integer.TryParse(args(0), port) Then
-            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file]" & vbLf &
+            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file] [files-folder]" & vbLf &
                                     "       BnetServer.exe --add name password [accounts-file]")
             Return 2
         End If
@@ -23,6 +23,7 @@ Module Program
         Dim state As New ServerState(New AccountStore(accountsFile))
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()
+        If args.Length > 2 Then ClientSession.ServeFiles(state, args(2), port)
         Log("listening on 127.0.0.1:" & port & " (" & state.Accounts.Count & " accounts in " & accountsFile & ")")
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
