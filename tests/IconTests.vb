@@ -6,7 +6,7 @@ Imports Entelechy
 Public Class IconTests
 
     ''' <summary>A fresh AppData; Icons_Temp/Icons_Store keep their first path in Static locals, so those are cleared.</summary>
-    Private Shared Function FreshAppData() As String
+    Friend Shared Function FreshAppData() As String
         Dim dir As String = NewAppData()
         For Each f In GetType(modIconHandler).GetFields(BindingFlags.NonPublic Or BindingFlags.Static)
             If f.Name.StartsWith("$STATIC$get_Icons_") Then f.SetValue(Nothing, Nothing)
@@ -19,7 +19,7 @@ Public Class IconTests
     ''' A .bni file: header, one record per 28x14 icon (flags, size, product codes, 0), then an RLE 24-bit Targa
     ''' stored bottom-up in which every row of an icon is one raw pixel of Mark and a run of 27 pixels of Fill.
     ''' </summary>
-    Private Shared Function MakeBni(ParamArray Icons As (Flags As UInteger, Codes As String(), Mark As Color, Fill As Color)()) As Byte()
+    Friend Shared Function MakeBni(ParamArray Icons As (Flags As UInteger, Codes As String(), Mark As Color, Fill As Color)()) As Byte()
         Dim ms As New MemoryStream()
         Dim w As New BinaryWriter(ms)
         w.Write(16UI) : w.Write(1US) : w.Write(0US) : w.Write(CUInt(Icons.Length))
@@ -42,7 +42,7 @@ Public Class IconTests
         Return ms.ToArray()
     End Function
 
-    Private Shared Function Pixel(ByVal Picture As Image, ByVal X As Integer, ByVal Y As Integer) As Integer
+    Friend Shared Function Pixel(ByVal Picture As Image, ByVal X As Integer, ByVal Y As Integer) As Integer
         Return CType(Picture, Bitmap).GetPixel(X, Y).ToArgb()
     End Function
 

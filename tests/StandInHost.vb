@@ -16,6 +16,11 @@ Public MustInherit Class StandInHost
     Private ReadOnly ServerLog As New List(Of String)
 
     Protected Sub New(Product As BnetClient.GameType, GameFiles As String(), ParamArray Accounts As String())
+        Me.New(Product, GameFiles, Nothing, Accounts)
+    End Sub
+
+    ''' <summary>The same with the stand-in serving the files of a folder (on its port and on 127.0.0.1:6112).</summary>
+    Protected Sub New(Product As BnetClient.GameType, GameFiles As String(), Files As DirectoryInfo, ParamArray Accounts As String())
         Me.Product = Product
         Dim dir As String = NewAppData()
         Dim engine As String = Path.Combine(dir, "engine")
@@ -37,7 +42,7 @@ Public MustInherit Class StandInHost
         For i As Integer = 0 To Accounts.Length - 2 Step 2
             Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --add {Accounts(i)} {Accounts(i + 1)} ""{accountsFile}""") With {.UseShellExecute = False}).WaitForExit()
         Next
-        Server = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {Port} ""{accountsFile}""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Server = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {Port} ""{accountsFile}""" & If(Files Is Nothing, "", $" ""{Files.FullName}""")) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         Dim ready As New Threading.ManualResetEvent(False)
         AddHandler Server.OutputDataReceived, Sub(sender, e)
                                                   If e.Data Is Nothing Then Exit Sub
@@ -56,6 +61,7 @@ Public MustInherit Class StandInHost
             f.Dispose()
         Next
         If Not Server.HasExited Then Server.Kill()
+        Server.WaitForExit()
     End Sub
 
     ''' <summary>Whether the stand-in printed a line containing the text.</summary>

@@ -38,7 +38,6 @@ Partial Public Class ClientSession
         Log("files from " & FilesFolder)
         If Port = FilePort Then Exit Sub
         Dim listener As New TcpListener(IPAddress.Loopback, FilePort)
-        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         Try
             listener.Start()
         Catch ex As SocketException
