@@ -27,9 +27,12 @@ Partial Public Class BnetClient
         Return d
     End Function
 
-    ''' <summary>Fetches LocalFile unless it is there with at least the server's time; gives an error text or Nothing.</summary>
+    ''' <summary>
+    ''' Fetches LocalFile unless it is there with the server's time or later (file systems keep the time coarser than
+    ''' the server's FILETIME: FAT to 2 s); gives "" when fetched, an error text, or Nothing when not needed.
+    ''' </summary>
     Private Function Fetch(ByVal LocalFile As String, ByVal ServerTime As Date, Optional ByVal BannerID As UInteger = 0, Optional ByVal BannerExt As String = Nothing) As String
-        If My.Computer.FileSystem.FileExists(LocalFile) AndAlso My.Computer.FileSystem.GetFileInfo(LocalFile).LastWriteTimeUtc >= ServerTime Then Return Nothing
+        If My.Computer.FileSystem.FileExists(LocalFile) AndAlso My.Computer.FileSystem.GetFileInfo(LocalFile).LastWriteTimeUtc > ServerTime.AddSeconds(-2) Then Return Nothing
         Try
             Using d As BannerFileDownloader = NewDownloader(LocalFile, ServerTime, BannerID, BannerExt)
                 If d.ExecuteRequest Then Return String.Empty
