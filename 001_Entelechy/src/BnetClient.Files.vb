@@ -221,13 +221,13 @@ Partial Public Class BnetClient
         gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "Asking " & _Config.Server & " for " & IconsFile & " until it refuses...")
         RunInBackground(Sub()
                             For n As Integer = 1 To BAN_REQUESTS
+                                If My.Computer.FileSystem.FileExists(LocalFile) Then My.Computer.FileSystem.DeleteFile(LocalFile)
                                 Dim Result As String = Fetch(LocalFile, Nothing)
                                 If Result.Length > 0 Then
                                     Report(GeckoChat.ChatType.ServiceSuccess, "File request " & n & " refused (" & Result & "): the server has banned this connection for a while.")
                                     Exit Sub
                                 End If
                                 Report(GeckoChat.ChatType.ServiceInfo, "File request " & n & ": " & IconsFile & " received.")
-                                My.Computer.FileSystem.DeleteFile(LocalFile)
                             Next
                             Report(GeckoChat.ChatType.ServiceError, "The server still answers after " & BAN_REQUESTS & " file requests: no ban.")
                         End Sub)

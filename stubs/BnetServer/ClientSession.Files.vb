@@ -4,8 +4,8 @@
 ' FileRequestSeconds is refused (the connection reset unanswered) for BanSeconds. 0x15 CHECKAD answers with the
 ' next ad of ads.txt in the folder (lines "file link"), held back until AdSeconds have passed since the
 ' connection's last ad; 0x21 DISPLAYAD and 0x16 CLICKAD are logged. 0x2D GETICONDATA gives icons.bni's time and
-' name, then reads the client's cookie "visits" (0x24) and writes it back counted up (0x23); the cookies the client
-' gave back are kept per connection.
+' name (when there is one), then reads the client's cookie "visits" (0x24) and writes it back counted up (0x23);
+' the cookies the client gave back are kept per connection.
 
 Partial Public Class ClientSession
     Public Const FilePort As Integer = 6112
@@ -110,13 +110,17 @@ Partial Public Class ClientSession
         Log("file " & name & " sent to " & m_Peer & " (" & CodeText(product) & ", " & data.Length & " bytes from " & offset & ")")
     End Sub
 
-    ''' <summary>0x2D: FILETIME and name of icons.bni (0 when the folder has none); then the visits cookie is read.</summary>
+    ''' <summary>0x2D: FILETIME and name of icons.bni (no answer when there is none to serve); then the visits cookie is read.</summary>
     Private Sub OnGetIconData()
         Dim icons As String = ServedFile("icons.bni")
-        Dim p As New PacketWriter(BNCS_GETICONDATA)
-        p.WriteUInt64(If(icons Is Nothing, 0UL, CULng(File.GetLastWriteTimeUtc(icons).ToFileTimeUtc)))
-        p.WriteString("icons.bni")
-        Send(p)
+        If icons Is Nothing Then
+            Log("icon data asked by " & Who & ": no icons.bni to serve, not answered")
+        Else
+            Dim p As New PacketWriter(BNCS_GETICONDATA)
+            p.WriteUInt64(CULng(File.GetLastWriteTimeUtc(icons).ToFileTimeUtc))
+            p.WriteString("icons.bni")
+            Send(p)
+        End If
         Dim c As New PacketWriter(BNCS_READCOOKIE)
         c.WriteUInt32(m_State.NextRandom)
         c.WriteUInt32(UnixTime)
