@@ -1,5 +1,5 @@
 ' Stand-in for the Battle.net chat server: one client connection. The first byte picks the protocol
-' (0x01 chat, 0x02 file transfer, in ClientSession.Files.vb); chat messages go through HandleMessage's Select Case, one handler
+' (0x01 chat, 0x02 file transfer); chat messages go through HandleMessage's Select Case, one handler
 ' per message id. Log-on: 0x50 AUTH_INFO, 0x51 AUTH_CHECK (accepted unchecked), 0x3A LOGONRESPONSE2
 ' (password hash, logon type 0) or 0x53/0x54 (SRP, logon type 2, WAR3/W3XP), account creation (0x3D,
 ' 0x52) and password change. Chat is in ClientSession.Chat.vb.
