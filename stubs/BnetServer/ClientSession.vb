@@ -62,7 +62,7 @@ Partial Public Class ClientSession
                 Case PROTOCOL_BNCS
                     ReadMessages()
                 Case PROTOCOL_BNFTP
-                    Log("file transfer request from " & m_Peer & ": not served, closing")
+                    OnFileRequest()
                 Case -1
                 Case Else
                     Log("unknown protocol from " & m_Peer & ", closing")
@@ -166,6 +166,10 @@ Partial Public Class ClientSession
                     Case BNCS_LEAVECHAT
                         LeaveChannel()
                 End Select
+            Case BNCS_GETICONDATA : OnGetIconData()
+            Case BNCS_CHECKAD : OnCheckAd(r)
+            Case BNCS_DISPLAYAD, BNCS_CLICKAD : OnAdSeen(ID, r)
+            Case BNCS_READCOOKIE : OnReadCookie(r)
             Case Else
                 Log("message 0x" & ID.ToString("X2") & " from " & Who & " not handled, ignored")
         End Select

@@ -1,6 +1,7 @@
 ' Stand-in for the Battle.net chat server: the program. Listens on 127.0.0.1 only and serves each
 ' connection on its own thread (ClientSession). Usage:
-'   BnetServer.exe [port] [accounts-file] [realm-port]  serve (port 6112, ./accounts.txt; the realm on a free port by default)
+'   BnetServer.exe [port] [accounts-file] [realm-port] [files-folder]  serve (port 6112, ./accounts.txt; the realm on a
+'                                                   free port by default or with 0; files: ClientSession.Files.vb)
 '   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
 '   BnetServer.exe --char name character [accounts-file] add a Diablo II realm character to an account
 
@@ -19,7 +20,7 @@ Module Program
         Dim port As Integer = DefaultPort
         Dim accountsFile As String = DefaultAccounts
         If args.Length > 0 AndAlso Not Integer.TryParse(args(0), port) Then
-            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file] [realm-port]" & vbLf &
+            Console.Error.WriteLine("usage: BnetServer.exe [port] [accounts-file] [realm-port] [files-folder]" & vbLf &
                                     "       BnetServer.exe --add name password [accounts-file]")
             Return 2
         End If
@@ -32,6 +33,7 @@ Module Program
         Log("realm " & state.Realm.Title & " on 127.0.0.1:" & state.Realm.Port)
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()
+        If args.Length > 3 Then ClientSession.ServeFiles(state, args(3), port)
         Log("listening on 127.0.0.1:" & port & " (" & state.Accounts.Count & " accounts in " & accountsFile & ")")
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
