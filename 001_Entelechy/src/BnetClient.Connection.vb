@@ -36,7 +36,6 @@ Partial Public Class BnetClient
     Private NextSend As Date = Date.MinValue
     Private WithEvents tmrSend As New Windows.Forms.Timer With {.Interval = 50}
     Private WithEvents tmrKeepAlive As New Windows.Forms.Timer With {.Interval = 480000}
-    Private ReadOnly Friends As New List(Of String)
 
     Private Delegate Sub PacketCallback(ByVal Data As Byte())
 
@@ -105,10 +104,6 @@ Partial Public Class BnetClient
         If _Status = STATUS_UNREAD Then _Status = STATUS_ONLINE
     End Sub
 
-    Public Function IsFriend(ByVal Account As String) As Boolean
-        Return Friends.Exists(Function(f) String.Equals(f, Account, StringComparison.OrdinalIgnoreCase))
-    End Function
-
 #Region "Socket"
 
     Private Sub ConnectAndRead(ByVal Host As String, ByVal Port As Integer)
@@ -135,6 +130,7 @@ Partial Public Class BnetClient
             Loop
         Catch ex As Exception
             If Client Is c OrElse Client Is Nothing AndAlso Not UserClosed Then
+                NoteLost(ex)
                 If IsHandleCreated Then BeginInvoke(New Action(Of String)(AddressOf Lost), ex.Message)
             End If
         End Try
@@ -205,6 +201,7 @@ Partial Public Class BnetClient
             Dim Data() As Byte = Packet.GetData
             Stream.Write(Data, 0, Data.Length)
         Catch ex As Exception
+            NoteLost(ex)
             Lost(ex.Message)
         Finally
             Packet.Dispose()
@@ -227,7 +224,7 @@ Partial Public Class BnetClient
         If UserClosed Then
             gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, Message)
         ElseIf _Config.AutoReconnect Then
-            gChat.ReconnectAlert(Message, CUShort(Math.Min(Math.Max(_Config.DefaultReconnect, 1), UShort.MaxValue)))
+            gChat.ReconnectAlert(Message, ReconnectWait())
         End If
     End Sub
 
@@ -374,6 +371,7 @@ Partial Public Class BnetClient
             Dim fi = My.Computer.FileSystem.GetFileInfo(Files(0))
             ExeInfo = fi.Name & " " & fi.LastWriteTime.ToString("MM/dd/yy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & " " & fi.Length
         End If
+        If Not _Config.Account.Client.UDPPlug Then SendUdpPingResponse()
         Dim Keys() As ProductKey = KeysOfProduct()
         Dim p As New BNCSPacket(BNCS_AUTH_CHECK)
         p.InsertUInt32(ClientToken)
@@ -625,25 +623,11 @@ Partial Public Class BnetClient
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)
                 Case BNCS_SETEMAIL : OnSetEmail()
-                Case BNCS_FRIENDSLIST
-                    Friends.Clear()
-                    Dim Count As Integer = r.ReadByte
-                    For i As Integer = 1 To Count
-                        Friends.Add(r.ReadCString)
-                        r.ReadByte() : r.ReadByte() : r.ReadUInt32() : r.ReadCString()
-                    Next
-                Case BNCS_FRIENDSADD
-                    Friends.Add(r.ReadCString)
-                Case BNCS_FRIENDSREMOVE
-                    Dim i As Integer = r.ReadByte
-                    If i < Friends.Count Then Friends.RemoveAt(i)
-                Case BNCS_FRIENDSPOSITION
-                    Dim Old As Integer = r.ReadByte, [New] As Integer = r.ReadByte
-                    If Old < Friends.Count AndAlso [New] < Friends.Count Then
-                        Dim f As String = Friends(Old)
-                        Friends.RemoveAt(Old)
-                        Friends.Insert([New], f)
-                    End If
+                Case BNCS_FRIENDSLIST : OnFriendsList(r)
+                Case BNCS_FRIENDSUPDATE : OnFriendsUpdate(r)
+                Case BNCS_FRIENDSADD : OnFriendsAdd(r)
+                Case BNCS_FRIENDSREMOVE : OnFriendsRemove(r)
+                Case BNCS_FRIENDSPOSITION : OnFriendsPosition(r)
             End Select
         Catch ex As IO.EndOfStreamException
             gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "Packet 0x" & Hex(r.PacketID) & " was too short.")
@@ -731,8 +715,7 @@ Partial Public Class BnetClient
                 lvUsers.Items.Clear()
                 SetStatus(STATUS_ONLINE)
                 gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "Joined channel: " & Text)
-            Case EID_CHANNELFULL
-                gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The channel is full.")
+            Case EID_CHANNELFULL : OnChannelFull(Text)
             Case EID_CHANNELDOESNOTEXIST
                 gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The channel does not exist.")
             Case EID_CHANNELRESTRICTED
@@ -781,7 +764,7 @@ Partial Public Class BnetClient
         If Not String.IsNullOrEmpty(StatString) Then Item.Tag = StatString
         Dim Icon As String = If((Flags And (UserFlags.BlizzardRepresentative Or UserFlags.ChannelOperator Or UserFlags.Speaker Or UserFlags.Administrator Or UserFlags.Squelched)) <> 0,
                                 "FLAG_" & Hex(Flags And (UserFlags.BlizzardRepresentative Or UserFlags.ChannelOperator Or UserFlags.Speaker Or UserFlags.Administrator Or UserFlags.Squelched)),
-                                ProductOf(CStr(Item.Tag)))
+                                If((Flags And UserFlags.NoUDP) <> 0, "FLAG_10", ProductOf(CStr(Item.Tag))))
         If lvUsers.SmallImageList Is Nothing Then lvUsers.SmallImageList = New ImageList With {.ImageSize = New Size(28, 14), .ColorDepth = ColorDepth.Depth32Bit}
         If Not lvUsers.SmallImageList.Images.ContainsKey(Icon) AndAlso My.Computer.FileSystem.FileExists(Icons_Temp & "icons\" & Icon & ".png") Then
             Using ms As New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "icons\" & Icon & ".png"))
@@ -924,6 +907,7 @@ Partial Public Class BnetClient
         t = Replace(t, "%o", ConvertTime(CULng(Math.Max(Environment.TickCount - ConnectedAt, 0)), True))
         t = Replace(t, "%p", LastPing & "ms")
         t = Replace(t, "%q", Quote)
+        t = Replace(t, "%r", BNetData.UniqueName)
         t = Replace(t, "%s", If(MPControls Is Nothing, String.Empty, MPControls.GetSong))
         t = Replace(t, "%t", TimeOfDay.ToString(_Config.Display.TimeStamp))
         t = Replace(t, "%u", ConvertTime(CULng(Environment.TickCount And Integer.MaxValue), True))

@@ -29,6 +29,26 @@ Partial Class BnetClient
         Me.colPing = New System.Windows.Forms.ColumnHeader()
         Me.pnlWhispers = New System.Windows.Forms.FlowLayoutPanel()
         Me.txtSend = New System.Windows.Forms.TextBox()
+        Me.mnuUser = New System.Windows.Forms.ContextMenu()
+        Me.mnuName = New System.Windows.Forms.MenuItem()
+        Me.mnuWhisper = New System.Windows.Forms.MenuItem()
+        Me.mnuWhois = New System.Windows.Forms.MenuItem()
+        Me.mnuUserSpace1 = New System.Windows.Forms.MenuItem()
+        Me.mnuFriend = New System.Windows.Forms.MenuItem()
+        Me.mnuSquelch = New System.Windows.Forms.MenuItem()
+        Me.mnuUserSpace2 = New System.Windows.Forms.MenuItem()
+        Me.mnuProfile = New System.Windows.Forms.MenuItem()
+        Me.mnuChatBox = New System.Windows.Forms.ContextMenu()
+        Me.mnuClearChat = New System.Windows.Forms.MenuItem()
+        Me.mnuAdvanced = New System.Windows.Forms.MenuItem()
+        Me.mnuTimeStamp = New System.Windows.Forms.MenuItem()
+        Me.mnuRichText = New System.Windows.Forms.MenuItem()
+        Me.mnuUTF8 = New System.Windows.Forms.MenuItem()
+        Me.mnuEmoticons = New System.Windows.Forms.MenuItem()
+        Me.mnuJoinLeave = New System.Windows.Forms.MenuItem()
+        Me.mnuAddress = New System.Windows.Forms.ContextMenu()
+        Me.mnuOpenURL = New System.Windows.Forms.MenuItem()
+        Me.mnuCopyURL = New System.Windows.Forms.MenuItem()
         Me.tlpMain.SuspendLayout()
         CType(Me.splChat, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.splChat.Panel1.SuspendLayout()
@@ -95,6 +115,53 @@ Partial Class BnetClient
         Me.txtSend.Margin = New System.Windows.Forms.Padding(0)
         Me.txtSend.Name = "txtSend"
         '
+        'mnuUser
+        '
+        Me.mnuUser.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuName, Me.mnuWhisper, Me.mnuWhois, Me.mnuUserSpace1, Me.mnuFriend, Me.mnuSquelch, Me.mnuUserSpace2, Me.mnuProfile})
+        Me.mnuName.Index = 0
+        Me.mnuName.Text = "Insert Name"
+        Me.mnuWhisper.Index = 1
+        Me.mnuWhisper.Text = "Whisper"
+        Me.mnuWhois.Index = 2
+        Me.mnuWhois.Text = "Whois"
+        Me.mnuUserSpace1.Index = 3
+        Me.mnuUserSpace1.Text = "-"
+        Me.mnuFriend.Index = 4
+        Me.mnuFriend.Text = "Friend"
+        Me.mnuSquelch.Index = 5
+        Me.mnuSquelch.Text = "Squelch"
+        Me.mnuUserSpace2.Index = 6
+        Me.mnuUserSpace2.Text = "-"
+        Me.mnuProfile.Index = 7
+        Me.mnuProfile.Text = "Profile"
+        '
+        'mnuChatBox
+        '
+        Me.mnuChatBox.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuClearChat, Me.mnuAdvanced})
+        Me.mnuClearChat.Index = 0
+        Me.mnuClearChat.Text = "Clear Chat"
+        Me.mnuAdvanced.Index = 1
+        Me.mnuAdvanced.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuTimeStamp, Me.mnuRichText, Me.mnuUTF8, Me.mnuEmoticons, Me.mnuJoinLeave})
+        Me.mnuAdvanced.Text = "Advanced"
+        Me.mnuTimeStamp.Index = 0
+        Me.mnuTimeStamp.Text = "Timestamps"
+        Me.mnuRichText.Index = 1
+        Me.mnuRichText.Text = "Rich Text"
+        Me.mnuUTF8.Index = 2
+        Me.mnuUTF8.Text = "UTF-8"
+        Me.mnuEmoticons.Index = 3
+        Me.mnuEmoticons.Text = "Emoticons"
+        Me.mnuJoinLeave.Index = 4
+        Me.mnuJoinLeave.Text = "Join/Leave"
+        '
+        'mnuAddress
+        '
+        Me.mnuAddress.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuOpenURL, Me.mnuCopyURL})
+        Me.mnuOpenURL.Index = 0
+        Me.mnuOpenURL.Text = "Open Link"
+        Me.mnuCopyURL.Index = 1
+        Me.mnuCopyURL.Text = "Copy Link"
+        '
         'BnetClient
         '
         Me.Controls.Add(Me.tlpMain)
@@ -116,5 +183,25 @@ Partial Class BnetClient
     Friend WithEvents colPing As System.Windows.Forms.ColumnHeader
     Friend WithEvents pnlWhispers As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents txtSend As System.Windows.Forms.TextBox
+    Friend WithEvents mnuUser As System.Windows.Forms.ContextMenu
+    Friend WithEvents mnuName As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuWhisper As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuWhois As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUserSpace1 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFriend As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSquelch As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUserSpace2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuProfile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuChatBox As System.Windows.Forms.ContextMenu
+    Friend WithEvents mnuClearChat As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAdvanced As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTimeStamp As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuRichText As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUTF8 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuEmoticons As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuJoinLeave As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAddress As System.Windows.Forms.ContextMenu
+    Friend WithEvents mnuOpenURL As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuCopyURL As System.Windows.Forms.MenuItem
 
 End Class

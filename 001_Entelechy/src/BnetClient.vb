@@ -174,7 +174,7 @@ Public Class BnetClient
                 If .UI.ListWidth > 0 AndAlso splChat.Width > .UI.ListWidth Then splChat.SplitterDistance = splChat.Width - CInt(.UI.ListWidth)
                 If .UI.CustomCSS.Length > 0 Then gChat.SetCSS(.UI.CustomCSS.Replace("\n", vbNewLine))
             End With
-            gChat.LogFile = If(value.LogChat, AppData & "\Logs\" & value.Account.ProfileName, String.Empty)
+            gChat.LogFile = If(value.LogChat, AppData & "\Logs\" & value.Account.ProfileName & "\" & Now.ToString("yyyy'-'MM'-'dd") & ".html", String.Empty)
         End Set
     End Property
 

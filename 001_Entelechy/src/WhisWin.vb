@@ -45,7 +45,8 @@ Public Class WhisWin
     Private Sub gWhisper_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles gWhisper.Load
         gWhisper.TimeStampFormat = CType(Me.Parent.Tag(0), BnetClient).Config.Display.TimeStamp
         gWhisper.Emoticons = CType(Me.Parent.Tag(0), BnetClient).Config.Display.Emoticons
-        gWhisper.ToggleTimestamps(False)
+        gWhisper.ToggleTimestamps(CType(Me.Parent.Tag(0), BnetClient).Config.Display.TimeStampEnabled)
+        gWhisper.RichText = CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText
         gWhisper.SetCSS(CType(Me.Parent.Tag(0), BnetClient).Config.Display.UI.CustomCSS)
         Me.Font = CType(Me.Parent.Tag(0), BnetClient).txtSend.Font
         txtSend.BackColor = CType(Me.Parent.Tag(0), BnetClient).txtSend.BackColor
@@ -60,6 +61,7 @@ Public Class WhisWin
             mnuTimeStamp.Checked = CType(Me.Parent.Tag(0), BnetClient).Config.Display.TimeStampEnabled
             mnuRichText.Checked = CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText
             mnuEmoticons.Checked = CType(Me.Parent.Tag(0), BnetClient).Config.Display.Emoticons
+            mnuUTF8.Checked = CType(Me.Parent.Tag(0), BnetClient).Config.UTF8
 
             mnuChatBox.Show(Me.gWhisper, e.Location)
         End If
@@ -128,6 +130,7 @@ Public Class WhisWin
     Private Sub RichTextToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRichText.Click
         CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText = Not CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText
         CType(Me.Parent.Tag(0), BnetClient).gChat.RichText = CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText
+        gWhisper.RichText = CType(Me.Parent.Tag(0), BnetClient).Config.Display.RichText
         SaveSettings(CType(Me.Parent.Tag(0), BnetClient).Index, CType(Me.Parent.Tag(0), BnetClient).Config)
     End Sub
 
@@ -149,7 +152,7 @@ Public Class WhisWin
         OpenAddress(CStr(mnuAddress.Tag))
     End Sub
 
-    Private Sub OpenAddress(ByVal address As String)
+    Friend Shared Sub OpenAddress(ByVal address As String)
         If String.IsNullOrEmpty(address) Then Return
         Dim target As Uri = Nothing
         If Not Uri.TryCreate(address, UriKind.Absolute, target) Then

@@ -76,6 +76,7 @@ Partial Public Class ClientSession
                 m_State.Users.Add(Me)
             End If
             m_StatString = statString
+            If Not m_Udp Then m_Flags = m_Flags Or FLAG_NOUDP
         End SyncLock
         Log("enter chat " & m_UniqueName & " (" & CodeText(m_Product) & ")")
         Dim p As New PacketWriter(BNCS_ENTERCHAT)
@@ -132,6 +133,7 @@ Partial Public Class ClientSession
             Next
             ch.Members.Add(Me)
             m_Channel = ch
+            SendFriendUpdates(m_Account)
         End SyncLock
         Log("join " & m_UniqueName & " " & channelName)
     End Sub
@@ -158,6 +160,7 @@ Partial Public Class ClientSession
         LeaveChannel()
         SyncLock m_State.SyncRoot
             m_State.Users.Remove(Me)
+            SendFriendUpdates(m_Account)
         End SyncLock
     End Sub
 
@@ -202,6 +205,14 @@ Partial Public Class ClientSession
                 End SyncLock
             Case "time"
                 SendInfo("Battle.net time: " & DateTime.Now.ToString("ddd MMM d  h:mm tt", Globalization.CultureInfo.InvariantCulture))
+            Case "f", "friends"
+                FriendsCommand(rest)
+            Case "ignore", "squelch"
+                Ignore(FirstWord(rest), True)
+            Case "unignore", "unsquelch"
+                Ignore(FirstWord(rest), False)
+            Case "away"
+                Away(rest)
             Case "join", "j"
                 If rest.Trim.Length = 0 Then
                     SendError("What channel do you want to join?")
@@ -233,6 +244,7 @@ Partial Public Class ClientSession
             Else
                 u.Send(EventFrom(EID_WHISPER, message))
                 Send(u.EventFrom(EID_WHISPERSENT, message))
+                TellAway(u)
             End If
         End SyncLock
     End Sub
@@ -248,6 +260,7 @@ Partial Public Class ClientSession
             Else
                 SendInfo(u.m_UniqueName & " is using " & u.ProductTitle & " in the channel " & u.m_Channel.Name & ".")
             End If
+            TellAway(u)
         End SyncLock
     End Sub
 End Class

@@ -143,6 +143,10 @@ Partial Public Class ClientSession
                 Dim account As String = r.ReadString
                 r.ReadString()
                 Log("e-mail of " & account & " changed to " & r.ReadString & ", ignored")
+            Case BNCS_UDPPINGRESPONSE
+                m_Udp = True
+            Case BNCS_FRIENDSLIST
+                OnFriendsList()
             Case BNCS_ENTERCHAT, BNCS_GETCHANNELLIST, BNCS_JOINCHANNEL, BNCS_CHATCOMMAND, BNCS_LEAVECHAT
                 If m_Account.Length = 0 Then
                     Log("message 0x" & ID.ToString("X2") & " from " & m_Peer & " before log-on, ignored")
