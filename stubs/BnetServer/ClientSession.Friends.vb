@@ -113,7 +113,8 @@ Partial Public Class ClientSession
                 Case "l", "list"
                     SendInfo(If(list.Count = 0, "Your friends list is empty.", "Your friends are:"))
                     For n As Integer = 0 To list.Count - 1
-                        Dim f As ClientSession = m_State.Users.FirstOrDefault(Function(x) String.Equals(x.m_Account, list(n), StringComparison.OrdinalIgnoreCase))
+                        Dim buddy As String = list(n)
+                        Dim f As ClientSession = m_State.Users.FirstOrDefault(Function(x) String.Equals(x.m_Account, buddy, StringComparison.OrdinalIgnoreCase))
                         SendInfo((n + 1) & ": " & list(n) & If(f Is Nothing, ", offline", ", using " & f.ProductTitle & If(f.m_Channel Is Nothing, "", " in the channel " & f.m_Channel.Name)) & ".")
                     Next
                 Case Else
