@@ -60,7 +60,12 @@ Public Class FriendsSquelchTests
     <Fact>
     Public Sub AFriendAddedFromTheUserMenuIsAFriendUntilRemoved()
         Dim a As BnetClient = Online(NewClient("alice", "secret1"), "A")
-        Dim b As BnetClient = Online(NewClient("bob", "secret2"), "B")
+        Dim b As BnetClient = NewClient("bob", "secret2")
+        b.Config.Account.Client.UDPPlug = True
+        Online(b, "B")
+        ' bob's plug (no UDP answer) shows in alice's list; alice answered.
+        Assert.True(WaitFor(Function() a.lvUsers.Items.ContainsKey("bob") AndAlso a.lvUsers.Items("bob").ImageKey = "FLAG_10"))
+        Assert.Equal("STAR", a.lvUsers.Items("alice").ImageKey)
         PickFromUserList(a, "bob", a.mnuFriend)
         Assert.True(WaitFor(Function() a.IsFriend("bob")))
         a.SendMessage("/f l")

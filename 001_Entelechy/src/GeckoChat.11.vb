@@ -134,6 +134,8 @@ Partial Public Class GeckoChat
                     ' must equal "joinleave" exactly, so an element with more than one class does
                     ' not match.
                     If splitted AndAlso CType(CType(CType(node, GeckoNode).ParentElement, GeckoNode).ParentElement, GeckoNode).ParentElement.ParentElement.ParentElement.ClassName = "joinleave" Then Continue For
+                    ' A row hidden on its own (a squelched user's line, HideMessages) is skipped too.
+                    If ("" & node.ParentElement.ParentElement.ParentElement.ParentElement.ParentElement.GetAttribute("style")).Contains("display: none") Then Continue For
                     Dim msg As String
                     ' The text comes from the first case that fits. A plain text first child or a
                     ' protocol element takes all text. A second child with children takes a clone
