@@ -149,6 +149,10 @@ Partial Public Class ClientSession
                 OnQueryRealms2()
             Case BNCS_LOGONREALMEX
                 OnLogonRealmEx(r)
+            Case BNCS_UDPPINGRESPONSE
+                m_Udp = True
+            Case BNCS_FRIENDSLIST
+                OnFriendsList()
             Case BNCS_ENTERCHAT, BNCS_GETCHANNELLIST, BNCS_JOINCHANNEL, BNCS_CHATCOMMAND, BNCS_LEAVECHAT
                 If m_Account.Length = 0 Then
                     Log("message 0x" & ID.ToString("X2") & " from " & m_Peer & " before log-on, ignored")
