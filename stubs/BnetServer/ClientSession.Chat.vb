@@ -78,6 +78,7 @@ Partial Public Class ClientSession
             m_StatString = statString
         End SyncLock
         Log("enter chat " & m_UniqueName & " (" & CodeText(m_Product) & ")")
+        m_State.UserData.LoggedOn(m_Account)
         Dim p As New PacketWriter(BNCS_ENTERCHAT)
         p.WriteString(m_UniqueName)
         p.WriteString(m_StatString)

@@ -71,6 +71,7 @@ Partial Public Class ClientSession
             Log("error with " & Who & ": " & ex.ToString)
         Finally
             LeaveChat()
+            If m_Account.Length > 0 Then m_State.UserData.LoggedOff(m_Account, CLng(m_Started.Elapsed.TotalSeconds))
             m_Client.Close()
             Log("disconnect " & Who)
         End Try
@@ -160,6 +161,7 @@ Partial Public Class ClientSession
                     Case BNCS_LEAVECHAT
                         LeaveChannel()
                 End Select
+            Case BNCS_READUSERDATA, BNCS_WRITEUSERDATA, BNCS_PROFILE, BNCS_WARCRAFTGENERAL, BNCS_CLANMEMBERINFORMATION : OnProfileMessage(ID, r)
             Case Else
                 Log("message 0x" & ID.ToString("X2") & " from " & Who & " not handled, ignored")
         End Select

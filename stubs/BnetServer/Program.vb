@@ -2,6 +2,7 @@
 ' connection on its own thread (ClientSession). Usage:
 '   BnetServer.exe [port] [accounts-file]              serve (port 6112, ./accounts.txt by default)
 '   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
+'   BnetServer.exe --set name key value [accounts-file] set a profile, record or clan value (UserData.vb)
 
 Module Program
 
@@ -10,6 +11,7 @@ Module Program
 
     Function Main(ByVal args As String()) As Integer
         If args.Length > 0 AndAlso args(0) = "--add" Then Return AddAccount(args)
+        If args.Length > 0 AndAlso args(0) = "--set" Then Return UserDataStore.SetFromArgs(args)
 
         Dim port As Integer = DefaultPort
         Dim accountsFile As String = DefaultAccounts
@@ -21,6 +23,7 @@ Module Program
         If args.Length > 1 Then accountsFile = args(1)
 
         Dim state As New ServerState(New AccountStore(accountsFile))
+        state.UserData = New UserDataStore(accountsFile & ".data")
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()
         Log("listening on 127.0.0.1:" & port & " (" & state.Accounts.Count & " accounts in " & accountsFile & ")")
@@ -73,6 +76,8 @@ End Module
 ''' </summary>
 Public Class ServerState
     Public ReadOnly Accounts As AccountStore
+    ''' <summary>The accounts' profiles, records and clans (UserData.vb).</summary>
+    Public UserData As UserDataStore
     Public ReadOnly SyncRoot As New Object
     ''' <summary>The sessions that entered chat (have a unique name).</summary>
     Public ReadOnly Users As New List(Of ClientSession)
