@@ -51,9 +51,17 @@ Partial Public Class BNProfile
                 gwDescription.SetCSS(ProfileCSS)
 
                 gwSex.Clear()
-                ' Returning here leaves the age, location and description views and all four
-                ' cursors as they were, because only gwSex has been cleared so far.
-                If Not gwSex.IsLoaded Then Return
+                ' Before the viewers have loaded (the control not shown yet) the text is filled in
+                ' once gwSex has loaded, so the first call is not lost.
+                If Not gwSex.IsLoaded Then
+                    Dim Retry As GeckoChat.LoadedEventHandler = Nothing
+                    Retry = Sub()
+                                RemoveHandler gwSex.Loaded, Retry
+                                BeginInvoke(New LoadAccountInfoCallback(AddressOf LoadProfileInfo), bReadOnly, InfoStrings)
+                            End Sub
+                    AddHandler gwSex.Loaded, Retry
+                    Return
+                End If
 
                 ' Only CRLF starts a new entry, so a lone LF stays inside one entry. An empty
                 ' string still adds one empty entry.

@@ -25,7 +25,7 @@ Partial Public Class BNProfile
                 lblSSHRNormalDisconnects.Text = ResString(ResMan.GetString("lblSSHRNormalDisconnects.Text"), New String() {IIf(InfoStrings(2) = String.Empty, "0", InfoStrings(2))})
                 ' IIf always evaluates both branches, so TrimTo4 and FTStrToDate run on indices 3
                 ' and 4 even when index 3 is empty.
-                lblSSHRNormalLastGame.Text = ResString(ResMan.GetString("lblSSHRLadderLastGame.Text"), New String() {IIf(InfoStrings(3) = String.Empty, ResMan.GetString("LAST_NEVER"), ResString(ResMan.GetString("LAST_GAME"), New String() {TrimTo4(InfoStrings(3)), FTStrToDate(InfoStrings(4)).ToString("M/dd/yyy HH:mm")}))})
+                lblSSHRNormalLastGame.Text = ResString(ResMan.GetString("lblSSHRNormalLastGame.Text"), New String() {IIf(InfoStrings(3) = String.Empty, ResMan.GetString("LAST_NEVER"), ResString(ResMan.GetString("LAST_GAME"), New String() {TrimTo4(InfoStrings(3)), FTStrToDate(InfoStrings(4)).ToString("M/dd/yyy HH:mm")}))})
 
                 lblSSHRLadderRecord.Text = ResString(ResMan.GetString("lblSSHRLadderRecord.Text"), New String() {IIf(InfoStrings(5) = String.Empty, "0", InfoStrings(5)), IIf(InfoStrings(6) = String.Empty, "0", InfoStrings(6))})
                 lblSSHRLadderDisconnects.Text = ResString(ResMan.GetString("lblSSHRLadderDisconnects.Text"), New String() {IIf(InfoStrings(7) = String.Empty, "0", InfoStrings(7))})

@@ -47,7 +47,7 @@ Partial Public Class BNProfile
                     mb.MsgBox(Me, ResString(My.Resources.ADDRESS_UNABLE_TO_HANDLE, e.URL), MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
                 End Using
             End Try
-        ElseIf e.Mouse.Button = Windows.Forms.MouseButtons.Right Then   'Show address context menu
+        ElseIf e.Mouse.Button = CType(2, MouseButtons) Then   'Show address context menu (the chat view passes the raw button value, 2 = right)
             ' The Copy and Open menu items read the address back from this Tag.
             mnuAddress.Tag = e.URL
             mnuAddress.Show(gb, e.Mouse.Location)
@@ -68,7 +68,7 @@ Partial Public Class BNProfile
 
     Private Sub gwBox_MouseUp(sender As Object, e As MouseEventArgs) Handles gwSex.MouseUp, gwAge.MouseUp, gwDescription.MouseUp, gwLocation.MouseUp
         Dim gwBox As GeckoChat = sender
-        If e.Button = MouseButtons.Right Then
+        If e.Button = CType(2, MouseButtons) Then
             ' The check marks are copied from the clicked box so the menu shows that box's state,
             ' not the last one toggled.
             mnuRichText.Checked = gwBox.RichText

@@ -592,6 +592,7 @@ Partial Public Class BnetClient
         j.InsertCString(If(String.IsNullOrEmpty(_Config.Account.HomeChannel), GameStringToName(_Config.Account.Client.Product.ToString), _Config.Account.HomeChannel))
         Send(j)
         Send(New BNCSPacket(BNCS_FRIENDSLIST))
+        ShowAccountInfo()
         tmrKeepAlive.Start()
         tmrIdle.Start()
         LastIdle = Now
@@ -625,6 +626,9 @@ Partial Public Class BnetClient
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)
                 Case BNCS_SETEMAIL : OnSetEmail()
+                Case BNCS_READUSERDATA : OnReadUserData(r)
+                Case BNCS_PROFILE, BNCS_CLANMEMBERINFORMATION : Answered(r.ReadUInt32, r)
+                Case BNCS_WARCRAFTGENERAL : OnWarcraftGeneral(Data)
                 Case BNCS_FRIENDSLIST
                     Friends.Clear()
                     Dim Count As Integer = r.ReadByte

@@ -214,10 +214,17 @@ Public Class BnetClient
         End Get
     End Property
 
+    ''' <summary>Opens the user's profile (BNProfile, or W3Profile for WAR3/W3XP) in Container, or in a new window (BnetClient.Profiles.vb).</summary>
     Public Sub GetUIProfile(ByVal Username As String, Optional ByVal Container As Object = Nothing)
+        ShowProfile(Username, Container)
     End Sub
 
+    ''' <summary>A WARCRAFTGENERAL (0x44) request with one DWORD and no answer, such as WID_SETICON.</summary>
     Public Sub BNCS_WARCRAFTGENERAL_Send(ByVal Request As Byte, ByVal Value As UInteger)
+        Dim p As New BNCSPacket(BNCS_WARCRAFTGENERAL)
+        p.InsertByte(Request)
+        p.InsertUInt32(Value)
+        Send(p)
     End Sub
 
     Public Sub ReadyBan()

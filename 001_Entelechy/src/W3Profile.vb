@@ -192,4 +192,121 @@ Partial Public Class W3Profile
             pctIcon.Image = pctIcon.ErrorImage
         End If
     End Sub
+
+    ' The Play tabs' label names per race in record order (RaceFromIndex 0-4), then Tournament.
+    Private Shared ReadOnly RaceLabels() As String = {"Human", "Orc", "Undead", "NightElf", "Random", "Tournament"}
+    Private Shared ReadOnly ClanRanks() As String = {"Initiate", "Peon", "Grunt", "Shaman", "Chieftain"}
+
+    ''' <summary>Homepage (0, profile\location) and Additional Information (1, profile\description); editable for one's own account.</summary>
+    Public Sub LoadProfileInfo(ByVal bReadOnly As Boolean, ByVal InfoStrings() As String)
+        If InvokeRequired Then
+            Invoke(New LoadAccountInfoCallback(AddressOf LoadProfileInfo), bReadOnly, InfoStrings)
+            Return
+        End If
+        txtHomepage.Text = DeCensor(InfoStrings(0))
+        txtAdditionalInformation.Text = DeCensor(InfoStrings(1))
+        txtHomepage.ReadOnly = bReadOnly
+        txtAdditionalInformation.ReadOnly = bReadOnly
+    End Sub
+
+    ''' <summary>Clan name (0), tag (1), rank 0-4 (2) and join date (3), from CLANMEMBERINFORMATION.</summary>
+    Public Sub LoadClanInfo(ByVal InfoStrings() As String)
+        If InvokeRequired Then
+            Invoke(New LoadClanInfoCallback(AddressOf LoadClanInfo), New Object() {InfoStrings})
+            Return
+        End If
+        lblClanName.Text = InfoStrings(0)
+        lblClanName.Tag = InfoStrings(1)
+        lblClanRanking.Text = If(CInt(InfoStrings(2)) < ClanRanks.Length, ClanRanks(CInt(InfoStrings(2))), InfoStrings(2))
+        lblJoinDate.Text = InfoStrings(3)
+    End Sub
+
+    ''' <summary>
+    ''' A WARCRAFTGENERAL (0x44) user or clan record, read from its sub-command on: the icon (user), the ladder
+    ''' records with their XP bars, the race records and (user) the team records.
+    ''' </summary>
+    Public Sub LoadRecordPacket(ByVal pktRead As BNCSReader)
+        If InvokeRequired Then
+            Invoke(New LoadAccountPacketCallback(AddressOf LoadRecordPacket), pktRead)
+            Return
+        End If
+        Dim User As Boolean = pktRead.ReadByte = WID_USERRECORD
+        pktRead.ReadUInt32() ' cookie
+        If User Then ShowIcon(BnetClient.CodeString(pktRead.ReadUInt32))
+        Dim Ladder As TableLayoutPanel = If(User, pnlWAR3LadderPersonal, pnlWAR3LadderClan)
+        Ladder.Controls.Clear()
+        For i As Integer = 1 To pktRead.ReadByte
+            Dim Type As String = BnetClient.CodeString(pktRead.ReadUInt32)
+            Dim Wins As UInteger = If(User, pktRead.ReadUInt16, pktRead.ReadUInt32)
+            Dim Losses As UShort = pktRead.ReadUInt16
+            Dim Level As Byte = pktRead.ReadByte
+            pktRead.ReadByte() ' hours
+            Dim XP As UInteger = If(User, pktRead.ReadUInt16, pktRead.ReadUInt32)
+            Dim Rank As UInteger = pktRead.ReadUInt32
+            AddLadderRecord(Ladder, Type, Wins, Losses, Level, Rank, If(User, GetUserPercent(CUShort(XP), Level), GetClanPercent(XP, Level)), String.Empty)
+        Next
+
+        Dim Play As TableLayoutPanel = If(User, pnlWAR3PlayPersonal, pnlWAR3PlayClan)
+        Dim Prefix As String = If(User, "lblWAR3PlayPersonal", "lblWAR3PlayClan")
+        Dim TotalWins, TotalLosses As Integer
+        For i As Integer = 0 To pktRead.ReadByte - 1
+            Dim Wins As Integer = pktRead.ReadUInt16
+            Dim Losses As Integer = pktRead.ReadUInt16
+            If i >= RaceLabels.Length Then Continue For
+            If i < 5 Then
+                Play.Controls(Prefix & RaceLabels(i)).Text = RaceFromIndex(i)
+                TotalWins += Wins
+                TotalLosses += Losses
+            End If
+            ShowRecord(Play, Prefix & RaceLabels(i), Wins, Losses)
+        Next
+        ShowRecord(Play, Prefix & "Total", TotalWins, TotalLosses)
+        If Not User Then Exit Sub
+
+        pnlWAR3LadderTeam.Controls.Clear()
+        For i As Integer = 1 To pktRead.ReadByte
+            Dim Type As String = BnetClient.CodeString(pktRead.ReadUInt32)
+            Dim Wins As UShort = pktRead.ReadUInt16
+            Dim Losses As UShort = pktRead.ReadUInt16
+            Dim Level As Byte = pktRead.ReadByte
+            pktRead.ReadByte() ' hours
+            Dim XP As UShort = pktRead.ReadUInt16
+            Dim Rank As UInteger = pktRead.ReadUInt32
+            Dim LastGame As Date = UInt64ToDate(pktRead.ReadUInt64).ToLocalTime
+            Dim Partners As New List(Of String)
+            For j As Integer = 1 To pktRead.ReadByte
+                Partners.Add(pktRead.ReadCString)
+            Next
+            AddLadderRecord(pnlWAR3LadderTeam, Type, Wins, Losses, Level, Rank, GetUserPercent(XP, Level), "with " & String.Join(", ", Partners) & ", last game " & LastGame.ToString("M/dd/yyyy"))
+        Next
+    End Sub
+
+    ''' <summary>One ladder record in a ladder panel: its line and its XP bar.</summary>
+    Private Sub AddLadderRecord(ByVal Panel As TableLayoutPanel, ByVal Type As String, ByVal Wins As UInteger, ByVal Losses As UInteger, ByVal Level As Byte, ByVal Rank As UInteger, ByVal XPPercent As Double, ByVal Note As String)
+        Panel.Controls.Add(New Label With {.AutoSize = True, .ForeColor = Color.White, .Text = Type.Trim & ": level " & Level & ", " & Wins & "-" & Losses & If(Rank > 0, ", rank #" & Rank, String.Empty) & If(Note.Length > 0, vbCrLf & Note, String.Empty)})
+        Panel.Controls.Add(New ProgressBar With {.Value = CInt(Math.Max(0, Math.Min(100, XPPercent * 100))), .Height = 8, .Dock = DockStyle.Top})
+    End Sub
+
+    ''' <summary>Wins, losses and win percentage of one row of a Play panel.</summary>
+    Private Sub ShowRecord(ByVal Play As TableLayoutPanel, ByVal Row As String, ByVal Wins As Integer, ByVal Losses As Integer)
+        Play.Controls(Row & "Wins").Text = Wins.ToString
+        Play.Controls(Row & "Losses").Text = Losses.ToString
+        Play.Controls(Row & "Percent").Text = If(Wins + Losses = 0, 0, Wins * 100 \ (Wins + Losses)) & "%"
+    End Sub
+
+    ''' <summary>The icon's portrait, from the cache or downloaded (pctIcon_LoadCompleted caches it); the default icon shows the initial image.</summary>
+    Private Sub ShowIcon(ByVal Icon As String)
+        cmdIcon.Tag = Icon
+        pctIcon.Tag = Nothing
+        Dim Product As String = IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "WAR3", "W3XP")
+        Dim Cached As String = Icons_Temp & "\WAR3\Portrait\" & Product & "_" & Icon & ".gif"
+        If Icon.Length = 0 Then
+            pctIcon.Image = pctIcon.InitialImage
+        ElseIf My.Computer.FileSystem.FileExists(Cached) Then
+            pctIcon.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Cached)))
+        Else
+            pctIcon.Tag = Icon
+            pctIcon.LoadAsync("http://classic.battle.net/war3/ladder/portraits/animated/" & Product & "/" & Icon & ".gif")
+        End If
+    End Sub
 End Class

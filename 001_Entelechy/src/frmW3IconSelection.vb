@@ -13,7 +13,7 @@ Public Class frmW3IconSelection
         PopulateCombo()
         For i As Integer = 0 To cmbIcons.Items.Count - 1
             Dim c = CType(cmbIcons.Items(i), BnetClient.W3IconList)
-            If c.Name = CurrentIcon Then
+            If c.Icon = CurrentIcon Then
                 cmbIcons.SelectedIndex = i
                 Exit For
             End If
