@@ -37,6 +37,7 @@ Public MustInherit Class StandInHost
         For i As Integer = 0 To Accounts.Length - 2 Step 2
             Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --add {Accounts(i)} {Accounts(i + 1)} ""{accountsFile}""") With {.UseShellExecute = False}).WaitForExit()
         Next
+        File.WriteAllLines(accountsFile & ".data", UserData)
         Server = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {Port} ""{accountsFile}""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         Dim ready As New Threading.ManualResetEvent(False)
         AddHandler Server.OutputDataReceived, Sub(sender, e)
@@ -50,6 +51,13 @@ Public MustInherit Class StandInHost
         Server.BeginErrorReadLine()
         Assert.True(ready.WaitOne(20000))
     End Sub
+
+    ''' <summary>Lines of the stand-in's user data file (account, tab, key, tab, value), written before it starts.</summary>
+    Protected Overridable ReadOnly Property UserData As String()
+        Get
+            Return New String() {}
+        End Get
+    End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Forms

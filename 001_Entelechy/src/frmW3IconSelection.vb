@@ -44,7 +44,7 @@ Public Class frmW3IconSelection
                 lblInfo.Text = ResString(ResMan.GetString("INFO_ICON"), GetW3IcoName(bEXP, Ico.Icon), Ico.Wins) & IIf(Ico.Enabled = 1, String.Empty, vbNewLine & ResMan.GetString("INFO_ICON_NOTMET"))
                 If My.Computer.FileSystem.FileExists(Icons_Temp & "\WAR3\Portrait\" & IIf(bEXP, "W3XP", "WAR3") & "_" & Ico.Icon & ".gif") Then
                     pctIcon.Tag = Nothing
-                    pctIcon.Image = Image.FromFile(Icons_Temp & "\WAR3\Portrait\" & IIf(bEXP, "W3XP", "WAR3") & "_" & Ico.Icon & ".gif").Clone
+                    pctIcon.Image = Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "\WAR3\Portrait\" & IIf(bEXP, "W3XP", "WAR3") & "_" & Ico.Icon & ".gif")))
                 Else
                     pctIcon.Tag = Ico.Icon
                     cmbIcons.Enabled = False
