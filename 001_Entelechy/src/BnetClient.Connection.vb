@@ -584,6 +584,7 @@ Partial Public Class BnetClient
     Private Sub OnEnterChat(ByVal r As BNCSReader)
         BNetData.UniqueName = r.ReadCString
         gChat.AddChat(GeckoChat.ChatType.ServiceSuccess, My.Resources.PROTOCOL_BNCS, "Entered chat as " & BNetData.UniqueName & ".")
+        ShowAccountInfo()
         Dim l As New BNCSPacket(BNCS_GETCHANNELLIST)
         l.InsertUInt32(_Config.Account.Client.Product)
         Send(l)
@@ -592,7 +593,6 @@ Partial Public Class BnetClient
         j.InsertCString(If(String.IsNullOrEmpty(_Config.Account.HomeChannel), GameStringToName(_Config.Account.Client.Product.ToString), _Config.Account.HomeChannel))
         Send(j)
         Send(New BNCSPacket(BNCS_FRIENDSLIST))
-        ShowAccountInfo()
         tmrKeepAlive.Start()
         tmrIdle.Start()
         LastIdle = Now
@@ -619,6 +619,9 @@ Partial Public Class BnetClient
                 Case BNCS_AUTH_INFO : OnAuthInfo(r)
                 Case BNCS_AUTH_CHECK : OnAuthCheck(r)
                 Case BNCS_LOGONRESPONSE2 : OnLogonResponse2(r)
+                Case BNCS_READUSERDATA : OnReadUserData(r)
+                Case BNCS_PROFILE, BNCS_CLANMEMBERINFORMATION : Answered(r.ReadUInt32, r)
+                Case BNCS_WARCRAFTGENERAL : OnWarcraftGeneral(Data)
                 Case BNCS_CREATEACCOUNT2, BNCS_AUTH_ACCOUNTCREATE : OnCreateAccount2(r)
                 Case BNCS_AUTH_ACCOUNTLOGON : OnAuthAccountLogon(r)
                 Case BNCS_AUTH_ACCOUNTLOGONPROOF : OnAuthAccountLogonProof(r)
@@ -626,9 +629,6 @@ Partial Public Class BnetClient
                 Case BNCS_ENTERCHAT : OnEnterChat(r)
                 Case BNCS_CHATEVENT : OnChatEvent(r)
                 Case BNCS_SETEMAIL : OnSetEmail()
-                Case BNCS_READUSERDATA : OnReadUserData(r)
-                Case BNCS_PROFILE, BNCS_CLANMEMBERINFORMATION : Answered(r.ReadUInt32, r)
-                Case BNCS_WARCRAFTGENERAL : OnWarcraftGeneral(Data)
                 Case BNCS_FRIENDSLIST
                     Friends.Clear()
                     Dim Count As Integer = r.ReadByte
