@@ -117,6 +117,7 @@ Partial Public Class ClientSession
     Private Sub HandleMessage(ByVal ID As Byte, ByVal r As PacketReader)
         Select Case ID
             Case BNCS_NULL
+            Case BNCS_READUSERDATA, BNCS_WRITEUSERDATA, BNCS_PROFILE, BNCS_WARCRAFTGENERAL, BNCS_CLANMEMBERINFORMATION : OnProfileMessage(ID, r)
             Case BNCS_PING
                 OnPing(r)
             Case BNCS_AUTH_INFO
@@ -161,7 +162,6 @@ Partial Public Class ClientSession
                     Case BNCS_LEAVECHAT
                         LeaveChannel()
                 End Select
-            Case BNCS_READUSERDATA, BNCS_WRITEUSERDATA, BNCS_PROFILE, BNCS_WARCRAFTGENERAL, BNCS_CLANMEMBERINFORMATION : OnProfileMessage(ID, r)
             Case Else
                 Log("message 0x" & ID.ToString("X2") & " from " & Who & " not handled, ignored")
         End Select
