@@ -350,8 +350,8 @@ Partial Class W3Profile
         '
         Me.pnlWAR3PlayPersonal.BackColor = System.Drawing.Color.Transparent
         resources.ApplyResources(Me.pnlWAR3PlayPersonal, "pnlWAR3PlayPersonal")
-        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentLosses, 0, 9)
-        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentWins, 0, 9)
+        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentLosses, 2, 9)
+        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentWins, 1, 9)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTotalPercent, 3, 7)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTotalLosses, 2, 7)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTotalWins, 1, 7)
@@ -379,7 +379,7 @@ Partial Class W3Profile
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalRandomLosses, 2, 5)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalRandomWins, 1, 5)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalRandom, 0, 5)
-        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentPercent, 1, 9)
+        Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournamentPercent, 3, 9)
         Me.pnlWAR3PlayPersonal.Controls.Add(Me.lblWAR3PlayPersonalTournament, 0, 9)
         Me.pnlWAR3PlayPersonal.Name = "pnlWAR3PlayPersonal"
         '
@@ -559,7 +559,7 @@ Partial Class W3Profile
         '
         Me.pnlWAR3PlayClan.BackColor = System.Drawing.Color.Transparent
         resources.ApplyResources(Me.pnlWAR3PlayClan, "pnlWAR3PlayClan")
-        Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournamentWins, 0, 9)
+        Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournamentWins, 1, 9)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTotalPercent, 3, 7)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTotalLosses, 2, 7)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTotalWins, 1, 7)
@@ -587,7 +587,7 @@ Partial Class W3Profile
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanRandomLosses, 2, 5)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanRandomWins, 1, 5)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanRandom, 0, 5)
-        Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournamentLosses, 1, 9)
+        Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournamentLosses, 2, 9)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournament, 0, 9)
         Me.pnlWAR3PlayClan.Controls.Add(Me.lblWAR3PlayClanTournamentPercent, 3, 9)
         Me.pnlWAR3PlayClan.Name = "pnlWAR3PlayClan"

@@ -235,6 +235,7 @@ Partial Public Class W3Profile
         If User Then ShowIcon(BnetClient.CodeString(pktRead.ReadUInt32))
         Dim Ladder As TableLayoutPanel = If(User, pnlWAR3LadderPersonal, pnlWAR3LadderClan)
         Ladder.Controls.Clear()
+        Ladder.RowStyles.Clear()
         For i As Integer = 1 To pktRead.ReadByte
             Dim Type As String = BnetClient.CodeString(pktRead.ReadUInt32)
             Dim Wins As UInteger = If(User, pktRead.ReadUInt16, pktRead.ReadUInt32)
@@ -264,6 +265,7 @@ Partial Public Class W3Profile
         If Not User Then Exit Sub
 
         pnlWAR3LadderTeam.Controls.Clear()
+        pnlWAR3LadderTeam.RowStyles.Clear()
         For i As Integer = 1 To pktRead.ReadByte
             Dim Type As String = BnetClient.CodeString(pktRead.ReadUInt32)
             Dim Wins As UShort = pktRead.ReadUInt16
