@@ -79,6 +79,7 @@ Partial Public Class ClientSession
             If Not m_Udp Then m_Flags = m_Flags Or FLAG_NOUDP
         End SyncLock
         Log("enter chat " & m_UniqueName & " (" & CodeText(m_Product) & ")")
+        m_State.UserData.LoggedOn(m_Account)
         Dim p As New PacketWriter(BNCS_ENTERCHAT)
         p.WriteString(m_UniqueName)
         p.WriteString(m_StatString)

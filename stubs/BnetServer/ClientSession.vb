@@ -72,6 +72,7 @@ Partial Public Class ClientSession
             Log("error with " & Who & ": " & ex.ToString)
         Finally
             LeaveChat()
+            If m_Account.Length > 0 Then m_State.UserData.LoggedOff(m_Account, CLng(m_Started.Elapsed.TotalSeconds))
             m_Client.Close()
             Log("disconnect " & Who)
         End Try
@@ -117,6 +118,7 @@ Partial Public Class ClientSession
     Private Sub HandleMessage(ByVal ID As Byte, ByVal r As PacketReader)
         Select Case ID
             Case BNCS_NULL
+            Case BNCS_READUSERDATA, BNCS_WRITEUSERDATA, BNCS_PROFILE, BNCS_WARCRAFTGENERAL, BNCS_CLANMEMBERINFORMATION : OnProfileMessage(ID, r)
             Case BNCS_PING
                 OnPing(r)
             Case BNCS_AUTH_INFO

@@ -4,6 +4,7 @@
 '                                                   free port by default or with 0; files: ClientSession.Files.vb)
 '   BnetServer.exe --add name password [accounts-file]  add an account, or set its password (hash and SRP verifier)
 '   BnetServer.exe --char name character [accounts-file] add a Diablo II realm character to an account
+'   BnetServer.exe --set name key value [accounts-file] set a profile, record or clan value (UserData.vb)
 
 Module Program
 
@@ -16,6 +17,7 @@ Module Program
             Realm.AddCharacter(If(args.Length > 3, args(3), DefaultAccounts), args(1), args(2))
             Return 0
         End If
+        If args.Length > 0 AndAlso args(0) = "--set" Then Return UserDataStore.SetFromArgs(args)
 
         Dim port As Integer = DefaultPort
         Dim accountsFile As String = DefaultAccounts
@@ -31,6 +33,7 @@ Module Program
         Dim state As New ServerState(New AccountStore(accountsFile))
         state.Realm = New Realm(realmPort, accountsFile)
         Log("realm " & state.Realm.Title & " on 127.0.0.1:" & state.Realm.Port)
+        state.UserData = New UserDataStore(accountsFile & ".data")
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()
         If args.Length > 3 Then ClientSession.ServeFiles(state, args(3), port)
@@ -85,6 +88,8 @@ End Module
 Public Class ServerState
     Public ReadOnly Accounts As AccountStore
     Public Realm As Realm
+    ''' <summary>The accounts' profiles, records and clans (UserData.vb).</summary>
+    Public UserData As UserDataStore
     Public ReadOnly SyncRoot As New Object
     ''' <summary>The sessions that entered chat (have a unique name).</summary>
     Public ReadOnly Users As New List(Of ClientSession)
