@@ -440,16 +440,16 @@ Partial Public Class GeckoChat
              "application/ogg"
             '--- add to titlelist and event raise
             Dim tItem As DBList : tItem.URL = e.UserState
-            tItem.Title = webClient.ResponseHeaders("Content-Type") & " (" & ByteSize(e.TotalBytesToReceive) & ")"
+            tItem.Title = webClient.ResponseHeaders("Content-Type") & " (" & IIf(e.TotalBytesToReceive < 0, "Unknown Size", ByteSize(e.TotalBytesToReceive)) & ")"
             ' The part before "/" picks the media kind, so "image/png" gives "image".
             Select Case rHeader.ToLower.Substring(0, rHeader.IndexOf("/"))
               Case "image" : tItem.Type = 1
               Case "audio" : tItem.Type = 2
               Case "video" : tItem.Type = 3
             End Select
-            tItem.Type = 1 : TitleList.Add(tItem)
-            ' The full Content-Type header is sent as the label, not the stored title.
-            RaiseEvent UpdateHTMLObject(tItem.URL, webClient.ResponseHeaders("Content-Type"), e.TotalBytesToReceive)
+            TitleList.Add(tItem)
+            ' The full Content-Type header is sent as the label, not the stored title; an unknown length goes as 0.
+            RaiseEvent UpdateHTMLObject(tItem.URL, webClient.ResponseHeaders("Content-Type"), Math.Max(e.TotalBytesToReceive, 0))
             '--- stop the download
             webClient.CancelAsync()
           Case Else '--- anything greater 512 KB pass a placeholder

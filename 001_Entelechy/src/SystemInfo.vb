@@ -16,8 +16,7 @@ Public Class SystemInfo
     End Function
     Public Function Processor() As String
         Dim output As String = String.Empty
-        Dim ManagementScope As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_Processor")
-        For Each obj As ManagementObject In ManagementScope.Get
+        For Each obj As ManagementObject In Query("SELECT * FROM Win32_Processor")
 
             Dim processorTemplate As String = My.Resources.SYSINFO_CPU
 
@@ -31,7 +30,7 @@ Public Class SystemInfo
             If Not obj.GetPropertyValue("LoadPercentage") Is Nothing Then
                 load = obj.GetPropertyValue("LoadPercentage").ToString
             End If
-            Dim voltage As String = obj.GetPropertyValue("CurrentVoltage").ToString
+            Dim voltage As String = obj.GetPropertyValue("CurrentVoltage")?.ToString
             Dim l2Cache As String = obj.GetPropertyValue("L2CacheSize").ToString
             Dim l3Cache As String = String.Empty
             ' An L3 size of 0 counts as having no L3 cache.
@@ -57,15 +56,13 @@ Public Class SystemInfo
     End Function
     Public Function Motherboard() As String
         Dim output As String = String.Empty
-        Dim ManagementScope As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_BaseBoard")
-        For Each obj As ManagementObject In ManagementScope.Get
+        For Each obj As ManagementObject In Query("SELECT * FROM Win32_BaseBoard")
             output &= ResString(My.Resources.SYSINFO_MOBO_BOARD, _
                          obj.GetPropertyValue("Manufacturer").ToString, _
                          obj.GetPropertyValue("Product").ToString) & vbCrLf
         Next obj
         ' The BIOS lines always follow the board lines in the output.
-        ManagementScope = New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_BIOS")
-        For Each obj As ManagementObject In ManagementScope.Get
+        For Each obj As ManagementObject In Query("SELECT * FROM Win32_BIOS")
             output &= ResString(My.Resources.SYSINFO_MOBO_BIOS, _
                          obj.GetPropertyValue("Name").ToString, _
                          obj.GetPropertyValue("SMBIOSBIOSVersion").ToString) & vbCrLf
@@ -103,26 +100,26 @@ Public Class SystemInfo
     End Function
     Public Function Video() As String
         Dim output As String = String.Empty
-        Dim managementScope As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_VideoController")
-        For Each obj As ManagementObject In managementScope.Get
+        For Each obj As ManagementObject In Query("SELECT * FROM Win32_VideoController")
             output &= ResString(My.Resources.SYSINFO_VID, _
                          obj.GetPropertyValue("Name").ToString, _
                          ByteSize(obj.GetPropertyValue("AdapterRAM")), _
                          obj.GetPropertyValue("AdapterDACType").ToString) & vbCrLf
         Next obj
 
-        For Each Subkey As String In My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY").GetSubKeyNames
+        ' Where the key is missing (no such registry here) there is no monitor to list.
+        For Each Subkey As String In If(My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY")?.GetSubKeyNames, New String() {})
 
             For Each Subkey2 As String In My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey).GetSubKeyNames
 
                 ' Only instances that have a Control subkey are reported.
                 If My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey & "\" & Subkey2).GetSubKeyNames.Contains("Control") Then
 
-                    Dim registryData() As Byte = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey & "\" & Subkey2 & "\Device Parameters").GetValue("EDID")
+                    Dim registryData() As Byte = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey & "\" & Subkey2 & "\Device Parameters")?.GetValue("EDID")
 
                     ' EDID blocks start with the fixed header 00 FF FF FF FF FF FF 00; registry
                     ' data without it is not parsed.
-                    If registryData(0) = 0 And registryData(1) = 255 And registryData(2) = 255 And registryData(3) = 255 And _
+                    If registryData IsNot Nothing AndAlso registryData(0) = 0 And registryData(1) = 255 And registryData(2) = 255 And registryData(3) = 255 And _
                         registryData(4) = 255 And registryData(5) = 255 And registryData(6) = 255 And registryData(7) = 0 Then
 
                         ' Bytes 8-9 hold three 5-bit letters, high byte first. BitArray numbers
@@ -176,7 +173,7 @@ Public Class SystemInfo
                             dimensions = hDisplay & "x" & vDisplay & IIf((registryData(71) And 128), " (Interlaced)", String.Empty) & " (~" & Math.Round(Math.Sqrt(hBlank ^ 2 + vBlank ^ 2) / 25.4, 1) & """)"
                         End If
 
-                        Dim deviceDesc As String = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey & "\" & Subkey2).GetValue("DeviceDesc", String.Empty).ToString
+                        Dim deviceDesc As String = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Enum\DISPLAY\" & Subkey & "\" & Subkey2)?.GetValue("DeviceDesc", String.Empty)?.ToString
                         If Not String.IsNullOrEmpty(deviceDesc) AndAlso deviceDesc.Contains(";") Then
                             ' Only the text after the last ";" is kept.
                             deviceDesc = deviceDesc.Substring(deviceDesc.LastIndexOf(";") + 1)
@@ -201,11 +198,19 @@ Public Class SystemInfo
     End Function
     Public Function Audio() As String
         Dim output As String = String.Empty
-        Dim managementScope As New ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_SoundDevice")
-        For Each obj As ManagementObject In managementScope.Get
+        For Each obj As ManagementObject In Query("SELECT * FROM Win32_SoundDevice")
             output &= ResString(My.Resources.SYSINFO_AUD, obj.GetPropertyValue("Name").ToString) & vbCrLf
         Next obj
         Return output
+    End Function
+
+    ''' <summary>What WMI answers to a query; nothing where there is no WMI (Mono throws NotImplementedException).</summary>
+    Private Shared Function Query(ByVal wql As String) As IEnumerable(Of ManagementObject)
+        Try
+            Return New ManagementObjectSearcher("root\CIMV2", wql).Get.Cast(Of ManagementObject).ToList
+        Catch ex As NotImplementedException
+            Return New ManagementObject() {}
+        End Try
     End Function
 
 End Class

@@ -258,20 +258,20 @@ Public Class frmMain
                         End If
                         Dim sVersions(3) As String
                         If fVer.Contains(".") Then
-                            For i As Integer = 1 To 3
+                            For i As Integer = 0 To 3
                                 If fVer.Split(".").Count > i Then
                                     Dim fNum As String = fVer.Split(".")(i).Trim
-                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum &= StrDup(4 - fNum.Length, "0")
+                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum = StrDup(4 - fNum.Length, "0") & fNum
                                     sVersions(i) = fNum
                                 Else
                                     sVersions(i) = "0000"
                                 End If
                             Next
                         ElseIf fVer.Contains(",") Then
-                            For i As Integer = 1 To 3
+                            For i As Integer = 0 To 3
                                 If fVer.Split(",").Count > i Then
                                     Dim fNum As String = fVer.Split(",")(i).Trim
-                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum &= StrDup(4 - fNum.Length, "0")
+                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum = StrDup(4 - fNum.Length, "0") & fNum
                                     sVersions(i) = fNum
                                 Else
                                     sVersions(i) = "0000"
@@ -280,20 +280,20 @@ Public Class frmMain
                         End If
                         Dim sVerNum(3) As String
                         If xUp.Element("ver").Value.Contains(".") Then
-                            For i As Integer = 1 To 3
+                            For i As Integer = 0 To 3
                                 If xUp.Element("ver").Value.Split(".").Count > i Then
                                     Dim fNum As String = xUp.Element("ver").Value.Split(".")(i).Trim
-                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum &= StrDup(4 - fNum.Length, "0")
+                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum = StrDup(4 - fNum.Length, "0") & fNum
                                     sVerNum(i) = fNum
                                 Else
                                     sVerNum(i) = "0000"
                                 End If
                             Next
                         ElseIf xUp.Element("ver").Value.Contains(",") Then
-                            For i As Integer = 1 To 3
+                            For i As Integer = 0 To 3
                                 If xUp.Element("ver").Value.Split(",").Count > i Then
                                     Dim fNum As String = xUp.Element("ver").Value.Split(",")(i).Trim
-                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum &= StrDup(4 - fNum.Length, "0")
+                                    If IsNumeric(fNum) And fNum.Length < 4 Then fNum = StrDup(4 - fNum.Length, "0") & fNum
                                     sVerNum(i) = fNum
                                 Else
                                     sVerNum(i) = "0000"
