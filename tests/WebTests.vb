@@ -115,10 +115,9 @@ Public Class WebTests
         End Using
         Gecko.Xpcom.Initialize(engine)
         Serve("http://127.0.0.1/page.html", "<html><head><title>A &amp; B</title></head><body>x</body></html>")
+        ' An image long enough that its type is known while it still downloads, so the grabber stops the download.
         Dim png As String = Serve("http://127.0.0.1/pic.png", "")
-        Using bmp As New Bitmap(20, 10)
-            bmp.Save(png, Imaging.ImageFormat.Png)
-        End Using
+        File.WriteAllBytes(png, New Byte(300000) {})
         Using f As New Form, chat As New GeckoChat With {.Dock = DockStyle.Fill}
             f.Controls.Add(chat)
             f.Show()

@@ -28,10 +28,11 @@ Partial Public Class GeckoChat
         Public Delegate Sub UpdateHTMLTitleEventHandler(URL As String, Title As String)
 
         ''' <summary>
-        ''' e.UserState is used throughout as the URL of the link that was requested.
+        ''' e.UserState is used throughout as the URL of the link that was requested. A download stopped by the
+        ''' progress handler (already listed there) has no result to read.
         ''' </summary>
         Private Sub webClient_DownloadStringCompleted(sender As Object, e As System.Net.DownloadStringCompletedEventArgs) Handles webClient.DownloadStringCompleted
-            If e.Error Is Nothing Then
+            If e.Error Is Nothing AndAlso Not e.Cancelled Then
                 Dim Result As String = e.Result
                 If Not String.IsNullOrEmpty(webClient.ResponseHeaders("Content-Type")) Then
                     Dim ContentType As String = webClient.ResponseHeaders("Content-Type")
