@@ -20,9 +20,10 @@ Namespace My
 
         Private Sub MyApplication_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shutdown
             ' The updater starts only when both Update.zip and EUp.exe exist. Both paths are
-            ' quoted so folders with spaces reach it whole.
+            ' quoted so folders with spaces reach it whole. The program's own path is joined with the system's
+            ' separator, or Mono starts EUp with the parent folder as its base and it misses DotNetZip beside it.
             If My.Computer.FileSystem.FileExists(AppTemp & "\Update.zip") And My.Computer.FileSystem.FileExists(System.Windows.Forms.Application.StartupPath & "\EUp.exe") Then
-                Process.Start(System.Windows.Forms.Application.StartupPath & "\EUp.exe", "/tmp=""" & AppTemp & _
+                Process.Start(IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "EUp.exe"), "/tmp=""" & AppTemp & _
                         """ /app=""" & System.Windows.Forms.Application.StartupPath & """")
             End If
             My.Settings.Save()
