@@ -13,6 +13,7 @@ Public Class WebTests
     Private ReadOnly Port As Integer
     Private ReadOnly Server As Process
     Private ReadOnly Here As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly OldProxy As IWebProxy = WebRequest.DefaultWebProxy
 
     ''' <summary>Starts the web stand-in on the folder Web and makes it the proxy, as http_proxy makes it for the program.</summary>
     Public Sub New()
@@ -26,7 +27,7 @@ Public Class WebTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        WebRequest.DefaultWebProxy = Nothing
+        WebRequest.DefaultWebProxy = OldProxy
         Server.Kill()
     End Sub
 
