@@ -68,11 +68,14 @@ Public Class MainWindowTests
             Dim c As BnetClient = CType(Main.tbsProfiles.SelectedTab.Tag, BnetClient)
             Assert.True(WaitFor(Function() c.gChat.IsLoaded))
             Main.mnuHelpChat.PerformClick()
-            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time"}
+            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time", "/f ", "/away"}
                 Assert.Contains(cmd, ChatText(c.gChat))
             Next
+            Assert.DoesNotContain("/ignore", ChatText(c.gChat))
             ShowHelp(c, 1)
-            Assert.Contains("There is no help page 2", ChatText(c.gChat))
+            Assert.Contains("/unignore", ChatText(c.gChat))
+            ShowHelp(c, 2)
+            Assert.Contains("There is no help page 3", ChatText(c.gChat))
         Finally
             Main.Close()
         End Try

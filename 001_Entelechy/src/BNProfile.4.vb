@@ -119,7 +119,7 @@ Partial Public Class BNProfile
         ' ignored.
         If target.Scheme = Uri.UriSchemeHttp OrElse target.Scheme = Uri.UriSchemeHttps OrElse _
            target.Scheme = Uri.UriSchemeFtp OrElse target.Scheme = Uri.UriSchemeMailto Then
-            Process.Start(target.AbsoluteUri)
+            OpenShell(target.AbsoluteUri)
         End If
     End Sub
 

@@ -41,7 +41,7 @@ Partial Public Class BNProfile
                 ' Addresses that are not external reuse the catch path, so they get the same
                 ' message as a failed Process.Start.
                 If Not IsExternalAddress(e.URL) Then Throw New InvalidOperationException(e.URL)
-                Process.Start(e.URL)
+                OpenShell(e.URL)
             Catch ex As Exception
                 Using mb As New MessageFrame
                     mb.MsgBox(Me, ResString(My.Resources.ADDRESS_UNABLE_TO_HANDLE, e.URL), MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
@@ -90,7 +90,7 @@ Partial Public Class BNProfile
         Dim url As String = CStr(mnuAddress.Tag)
         ' Re-checked here because the right-click path stores the URL without checking it.
         If IsExternalAddress(url) Then
-            Process.Start(url)
+            OpenShell(url)
         Else
             Using mb As New MessageFrame
                 mb.MsgBox(Me, ResString(My.Resources.ADDRESS_UNABLE_TO_HANDLE, url), MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)

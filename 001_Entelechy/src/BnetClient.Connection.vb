@@ -773,11 +773,7 @@ Partial Public Class BnetClient
                                 "FLAG_" & Hex(Flags And (UserFlags.BlizzardRepresentative Or UserFlags.ChannelOperator Or UserFlags.Speaker Or UserFlags.Administrator Or UserFlags.Squelched)),
                                 If((Flags And UserFlags.NoUDP) <> 0, "FLAG_10", ProductOf(CStr(Item.Tag))))
         If lvUsers.SmallImageList Is Nothing Then lvUsers.SmallImageList = New ImageList With {.ImageSize = New Size(28, 14), .ColorDepth = ColorDepth.Depth32Bit}
-        If Not lvUsers.SmallImageList.Images.ContainsKey(Icon) AndAlso My.Computer.FileSystem.FileExists(Icons_Temp & "icons\" & Icon & ".png") Then
-            Using ms As New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "icons\" & Icon & ".png"))
-                lvUsers.SmallImageList.Images.Add(Icon, New Bitmap(Image.FromStream(ms)))
-            End Using
-        End If
+        LoadUserIcon(Icon)
         Item.ImageKey = Icon
     End Sub
 

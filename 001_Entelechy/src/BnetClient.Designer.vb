@@ -38,6 +38,7 @@ Partial Class BnetClient
         Me.mnuSquelch = New System.Windows.Forms.MenuItem()
         Me.mnuUserSpace2 = New System.Windows.Forms.MenuItem()
         Me.mnuProfile = New System.Windows.Forms.MenuItem()
+        Me.mnuChess = New System.Windows.Forms.MenuItem()
         Me.mnuChatBox = New System.Windows.Forms.ContextMenu()
         Me.mnuClearChat = New System.Windows.Forms.MenuItem()
         Me.mnuAdvanced = New System.Windows.Forms.MenuItem()
@@ -117,7 +118,7 @@ Partial Class BnetClient
         '
         'mnuUser
         '
-        Me.mnuUser.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuName, Me.mnuWhisper, Me.mnuWhois, Me.mnuUserSpace1, Me.mnuFriend, Me.mnuSquelch, Me.mnuUserSpace2, Me.mnuProfile})
+        Me.mnuUser.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuName, Me.mnuWhisper, Me.mnuWhois, Me.mnuUserSpace1, Me.mnuFriend, Me.mnuSquelch, Me.mnuUserSpace2, Me.mnuProfile, Me.mnuChess})
         Me.mnuName.Index = 0
         Me.mnuName.Text = "Insert Name"
         Me.mnuWhisper.Index = 1
@@ -134,6 +135,8 @@ Partial Class BnetClient
         Me.mnuUserSpace2.Text = "-"
         Me.mnuProfile.Index = 7
         Me.mnuProfile.Text = "Profile"
+        Me.mnuChess.Index = 8
+        Me.mnuChess.Text = "Play &Chess"
         '
         'mnuChatBox
         '
@@ -192,6 +195,7 @@ Partial Class BnetClient
     Friend WithEvents mnuSquelch As System.Windows.Forms.MenuItem
     Friend WithEvents mnuUserSpace2 As System.Windows.Forms.MenuItem
     Friend WithEvents mnuProfile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuChess As System.Windows.Forms.MenuItem
     Friend WithEvents mnuChatBox As System.Windows.Forms.ContextMenu
     Friend WithEvents mnuClearChat As System.Windows.Forms.MenuItem
     Friend WithEvents mnuAdvanced As System.Windows.Forms.MenuItem

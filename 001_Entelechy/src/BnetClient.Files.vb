@@ -10,6 +10,8 @@ Partial Public Class BnetClient
     Private Const BAN_REQUESTS As Integer = 50
     ' One download at a time: the tabs share the icon store and the ad folder.
     Private Shared ReadOnly FilesLock As New Object
+    ' Held while the icon cache is rebuilt and while a user list reads it.
+    Private Shared ReadOnly IconsLock As New Object
     Private IconsFile As String = "icons.bni"
     Private AdID As UInteger
     Private AdLink As String = String.Empty
@@ -73,8 +75,10 @@ Partial Public Class BnetClient
                                 Result = Fetch(LocalFile, ServerTime)
                                 If Result = String.Empty Then
                                     ' The cache keeps existing PNGs, so the old ones go before the newer file is unpacked.
-                                    If My.Computer.FileSystem.DirectoryExists(Icons_Temp & "icons") Then My.Computer.FileSystem.DeleteDirectory(Icons_Temp & "icons", FileIO.DeleteDirectoryOption.DeleteAllContents)
-                                    ParseIconsDefault()
+                                    SyncLock IconsLock
+                                        If My.Computer.FileSystem.DirectoryExists(Icons_Temp & "icons") Then My.Computer.FileSystem.DeleteDirectory(Icons_Temp & "icons", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                                        ParseIconsDefault()
+                                    End SyncLock
                                 End If
                             End SyncLock
                             If Result Is Nothing Then Exit Sub
@@ -93,13 +97,20 @@ Partial Public Class BnetClient
         lvUsers.SmallImageList.Images.Clear()
         For Each Item As ListViewItem In lvUsers.Items
             Dim Icon As String = Item.ImageKey
+            LoadUserIcon(Icon)
+            Item.ImageKey = Icon
+        Next
+    End Sub
+
+    ''' <summary>Adds a product or flag icon from the cache to the user list's images once, not while a tab rebuilds the cache.</summary>
+    Private Sub LoadUserIcon(ByVal Icon As String)
+        SyncLock IconsLock
             If Not lvUsers.SmallImageList.Images.ContainsKey(Icon) AndAlso My.Computer.FileSystem.FileExists(Icons_Temp & "icons\" & Icon & ".png") Then
                 Using ms As New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(Icons_Temp & "icons\" & Icon & ".png"))
                     lvUsers.SmallImageList.Images.Add(Icon, New Bitmap(Image.FromStream(ms)))
                 End Using
             End If
-            Item.ImageKey = Icon
-        Next
+        End SyncLock
     End Sub
 
 #End Region
@@ -168,7 +179,7 @@ Partial Public Class BnetClient
 
     Private Sub picAd_Click(sender As Object, e As EventArgs) Handles picAd.Click
         Try
-            Process.Start(AdLink)
+            OpenShell(AdLink)
         Catch ex As Exception
             gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "Could not open " & AdLink & ": " & ex.Message)
         End Try

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The main chat's menus, as the whisper window has them: the user menu on a name in the chat view or in the user
-''' list (insert name, whisper, /whois, friend, squelch, profile), the chat-box menu (clear, timestamps, rich text,
+''' list (insert name, whisper, /whois, friend, squelch, profile, chess), the chat-box menu (clear, timestamps, rich text,
 ''' UTF-8, emoticons, join/leave, each saved to the profile) and the link menu; a hovered name is picked in the user
 ''' list; a full channel is retried until joined or cancelled.
 ''' </summary>
@@ -46,6 +46,10 @@ Partial Public Class BnetClient
         Item.EnsureVisible()
     End Sub
 
+    Private Sub txtSend_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtSend.MouseWheel
+        gChat.ScrollTo(e.Delta)
+    End Sub
+
     Private Sub lvUsers_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvUsers.MouseUp
         If e.Button <> MouseButtons.Right Then Exit Sub
         Dim Item As ListViewItem = lvUsers.GetItemAt(e.X, e.Y)
@@ -87,6 +91,10 @@ Partial Public Class BnetClient
 
     Private Sub mnuProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuProfile.Click
         GetUIProfile(CStr(mnuUser.Tag), Nothing)
+    End Sub
+
+    Private Sub mnuChess_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuChess.Click
+        StartChess(CStr(mnuUser.Tag))
     End Sub
 
     Private Function IsSquelchListed(ByVal User As String) As Boolean

@@ -18,6 +18,18 @@ Public Module Functions
         Return Text
     End Function
 
+    ''' <summary>
+    ''' Opens a link or folder with the desktop's opener. Mono (6.6 on) refuses both through the shell ("Cannot find the
+    ''' specified file"), even with xdg-utils installed; there xdg-open is started itself.
+    ''' </summary>
+    Public Sub OpenShell(ByVal Target As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start(New ProcessStartInfo("xdg-open", """" & Target & """") With {.UseShellExecute = False})
+        Else
+            Process.Start(Target)
+        End If
+    End Sub
+
     ''' <summary>The title of a product code (TITLE_*), or the code itself when unknown.</summary>
     Public Function GameStringToName(ByVal Code As String) As String
         Dim f = GetType(modConstants).GetField("TITLE_" & Code)
@@ -155,7 +167,9 @@ Public Module Functions
         Const PageSize As Integer = 8
         Dim Lines() As String = {"/join channel (/j): join a channel", "/w name text (/m, /whisper, /msg): whisper a user",
                                  "/me text (/emote): emote", "/whois name (/where, /whereis): where a user is",
-                                 "/whoami: who and where you are", "/time: the server's time"}
+                                 "/whoami: who and where you are", "/time: the server's time",
+                                 "/f add|remove|list name (/friends; a, r, l): the friends list", "/away [text]: toggle away",
+                                 "/ignore name (/squelch): hide a user's lines", "/unignore name (/unsquelch): show them again"}
         Dim Pages As Integer = (Lines.Length + PageSize - 1) \ PageSize
         If Page < 0 OrElse Page >= Pages Then
             Client.gChat.AddChat(GeckoChat.ChatType.HelpInfo, "Help", "There is no help page " & (Page + 1) & "; pages 1 to " & Pages & ".")

@@ -15,7 +15,7 @@ Partial Public Class W3Profile
 
     Private Sub txtField_LinkClicked(ByVal sender As Object, ByVal e As LinkClickedEventArgs) Handles txtHomepage.LinkClicked, txtAdditionalInformation.LinkClicked
         'Start the clicked link
-        Process.Start(e.LinkText)
+        OpenShell(e.LinkText)
     End Sub
 
     Private Function RaceFromIndex(ByVal Index As Integer) As String
@@ -157,7 +157,7 @@ Partial Public Class W3Profile
 
     Private Sub pctClanInfo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pctClanInfo.Click
         'Open the Clan Info page on Battle.Net
-        Process.Start("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-clan-profile.aspx?Gateway=" & BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0) & "&ClanTag=" & lblClanName.Tag)
+        OpenShell("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-clan-profile.aspx?Gateway=" & BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0) & "&ClanTag=" & lblClanName.Tag)
     End Sub
     Private Sub cmdIcon_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdIcon.Click
         'Show the icon selection box
@@ -176,7 +176,7 @@ Partial Public Class W3Profile
     End Sub
     Private Sub pctWebProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pctWebProfile.Click
         'Open the Player Web Profile page on Battle.Net
-        Process.Start("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-player-profile.aspx?Gateway=" & (BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0)) & "&PlayerName=" & lblUserName.Text)
+        OpenShell("http://classic.battle.net/war3/ladder/" & IIf(CType(Me.Parent.Tag, BnetClient).Config.Account.Client.Product = BnetClient.GameType.WAR3, "war3", "w3xp") & "-player-profile.aspx?Gateway=" & (BNServerNames.GetGatewayName(CType(Me.Parent.Tag, BnetClient).Config.Server, True).Split(CChar(" "))(0)) & "&PlayerName=" & lblUserName.Text)
     End Sub
 
     Private Sub pctIcon_LoadCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs) Handles pctIcon.LoadCompleted

@@ -163,7 +163,7 @@ Public Class WhisWin
             Uri.TryCreate(Uri.UriSchemeHttp & Uri.SchemeDelimiter & address, UriKind.Absolute, target)
         End If
         If target IsNot Nothing AndAlso (target.Scheme = Uri.UriSchemeHttp OrElse target.Scheme = Uri.UriSchemeHttps) Then
-            Process.Start(target.AbsoluteUri)
+            OpenShell(target.AbsoluteUri)
         End If
     End Sub
 

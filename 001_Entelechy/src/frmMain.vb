@@ -871,13 +871,7 @@ Public Class frmMain
 #End Region
 
     Private Sub mnuHelpConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpConfig.Click
-        ' Mono (6.6 on) refuses a folder given to the shell ("Cannot find the specified file"), even with xdg-utils
-        ' installed; there the desktop's opener is started itself.
-        If Environment.OSVersion.Platform = PlatformID.Unix Then
-            Process.Start(New ProcessStartInfo("xdg-open", """" & AppData() & """") With {.UseShellExecute = False})
-            Exit Sub
-        End If
-        Process.Start(AppData())
+        OpenShell(AppData())
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpAbout.Click, mnuTrayAbout.Click

@@ -114,11 +114,11 @@ Public NotInheritable Class frmSplash
     End Sub
 
     Private Sub pctMozilla_Click(sender As System.Object, e As System.EventArgs) Handles pctMozilla.Click
-        System.Diagnostics.Process.Start("http://www.mozilla.org/poweredby")
+        OpenShell("http://www.mozilla.org/poweredby")
     End Sub
 
     Private Sub pctBattleNet_Click(sender As System.Object, e As System.EventArgs) Handles pctBattleNet.Click
-        System.Diagnostics.Process.Start("http://www.battle.net/")
+        OpenShell("http://www.battle.net/")
     End Sub
 
     Private Sub tmrUpdate_Tick(sender As System.Object, e As System.EventArgs) Handles tmrUpdate.Tick

@@ -2,8 +2,8 @@
 ' no renderer and no layout engine. The page is laid out as the project's own painter (GeckoChat's GeckoBox.OnPaint)
 ' stacks it: each element of class "contents" is a row, its text (an image counting as its alt text) wrapped to the
 ' control's width in the font of the first <style>'s body rule; rows start 2 pixels down with 4 pixels between them;
-' a row whose ancestor carries a class that the sheet's ".class" rule hides (display: none) takes no room. Form
-' fields and other boxes take no room of their own, so the mouse cannot reach them.
+' a row whose ancestor carries a class that the sheet's ".class" rule hides (display: none), or a style of its own
+' that hides it, takes no room. Form fields and other boxes take no room of their own, so the mouse cannot reach them.
 Namespace Gecko
 
     ''' <summary>Where the rows of one document lie, for one width.</summary>
@@ -64,7 +64,7 @@ Namespace Gecko
 
         Private Shared Function IsHidden(element As IElement, hidden As List(Of String)) As Boolean
             Do While element IsNot Nothing
-                If hidden.Contains(element.ClassName) Then Return True
+                If hidden.Contains(element.ClassName) OrElse ("" & element.GetAttribute("style")).Contains("display: none") Then Return True
                 element = element.ParentElement
             Loop
             Return False
