@@ -57,10 +57,15 @@ Public Class AccountToolsTests
         Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("Wrong password for alice")))
         a.gChat.ShowChangePassword(GeckoChat.ChatType.ServiceInfo, "BNCS", "Change password", a.Config.Account.Password)
         Submit(a.gChat, "cmdSetPassword", "txtPassword", "newpw2")
-        Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("The password could not be changed.")), ChatText(a.gChat))
+        Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("The password could not be changed. [Reset")), ChatText(a.gChat))
         Assert.Equal("nope", a.Config.Account.Password)
         Assert.True(Logged("change password alice from"))
         Assert.True(Logged(": failed"))
+        ' The refusal's prompt offers the change again, with the current and the new password.
+        Submit(a.gChat, "#CHANGEP")
+        Submit(a.gChat, "savePass", "oldpassword", "secret1", "newpassword", "newpw2")
+        Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("Password of alice changed.") AndAlso a.IsOnline), ChatText(a.gChat))
+        Assert.Equal("newpw2", a.Config.Account.Password)
     End Sub
 
     <Fact>

@@ -93,9 +93,10 @@ Partial Public Class BnetClient
         End If
     End Sub
 
-    ''' <summary>The server's answer to a password change: kept and saved, then logged on with it; or refused.</summary>
+    ''' <summary>The server's answer to a password change: kept and saved, then logged on with it; or refused, with the bad-logon prompt (reset, change password, log in, cancel).</summary>
     Private Sub PasswordChanged(ByVal Accepted As Boolean, ByVal Why As String)
         Dim NewPassword As String = ChangeNewPassword
+        Dim OldPassword As String = ChangeOldPassword
         ChangeNewPassword = Nothing
         ChangeOldPassword = Nothing
         If Accepted Then
@@ -104,8 +105,7 @@ Partial Public Class BnetClient
             gChat.AddChat(GeckoChat.ChatType.ServiceSuccess, My.Resources.PROTOCOL_BNCS, "Password of " & _Config.Account.Username & " changed.")
             Logon(_Config.Account.Password)
         Else
-            gChat.AddChat(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The password could not be changed" & Why & ".")
-            BNCS_Disconnect(False)
+            gChat.BadPassAlert(GeckoChat.ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, "The password could not be changed" & Why & ".", If(LogonType = 2, 40, 11), _Config.Account.Username, OldPassword, NewPassword)
         End If
     End Sub
 
