@@ -91,6 +91,18 @@ Public Class ChatViewTests
     End Sub
 
     <Fact>
+    Public Sub AnInChatFormTakesTheRoomOfItsMessageNotOfItsStyleSheet()
+        Dim c As New GeckoChat
+        Using frm = Open(c, Function() c)
+            c.AddChat(ChatType.ServiceSuccess, "BNCS", "first line")
+            c.ShowChangePassword(ChatType.ServiceError, "BNCS", "Change password", "pw")
+            Dim root = Browser(c).Document.DocumentElement
+            Assert.True(root.ScrollHeight <= root.OffsetHeight, root.ScrollHeight & " > " & root.OffsetHeight)
+            Assert.True(Shows(c, Green))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AProfileWithJoinLeaveOnShowsJoinLinesFromItsFirstJoin()
         NewAppData()
         Dim client As New BnetClient

@@ -166,6 +166,10 @@ Partial Public Class GeckoChat
                     Else
                         msg = node.TextContent
                     End If
+                    ' The style sheet an in-chat form brings along (the prompts' forms) is not painted.
+                    For Each css As GeckoHtmlElement In CType(node, GeckoHtmlElement).GetElementsByTagName("style")
+                        msg = msg.Replace(css.TextContent, String.Empty)
+                    Next
                     ' The message kind is the first word of the first attribute on the second
                     ' child, or on the only child. For example, "emote x" gives "emote". With no
                     ' attribute it stays "text".

@@ -1,9 +1,10 @@
 ' Stand-in for the Gecko browser control's layout (namespace Gecko): the plainest layout the chat page needs, with
 ' no renderer and no layout engine. The page is laid out as the project's own painter (GeckoChat's GeckoBox.OnPaint)
-' stacks it: each element of class "contents" is a row, its text (an image counting as its alt text) wrapped to the
-' control's width in the font of the first <style>'s body rule; rows start 2 pixels down with 4 pixels between them;
-' a row whose ancestor carries a class that the sheet's ".class" rule hides (display: none), or a style of its own
-' that hides it, takes no room. Form fields and other boxes take no room of their own, so the mouse cannot reach them.
+' stacks it: each element of class "contents" is a row, its text (an image counting as its alt text, a style sheet
+' in it as none) wrapped to the control's width in the font of the first <style>'s body rule; rows start 2 pixels
+' down with 4 pixels between them; a row whose ancestor carries a class that the sheet's ".class" rule hides
+' (display: none), or a style of its own that hides it, takes no room. Form fields and other boxes take no room of
+' their own, so the mouse cannot reach them.
 Namespace Gecko
 
     ''' <summary>Where the rows of one document lie, for one width.</summary>
@@ -91,11 +92,13 @@ Namespace Gecko
             End Select
         End Function
 
-        ''' <summary>The text of a node as painted, each image as its alt text, and the element each piece belongs to.</summary>
+        ''' <summary>The text of a node as painted (a style sheet in it left out), each image as its alt text, and the element each piece belongs to.</summary>
         Private Shared Sub Pieces(node As INode, into As List(Of KeyValuePair(Of String, IElement)))
             For Each child As INode In node.ChildNodes
                 If child.NodeType = AngleSharp.Dom.NodeType.Text Then
                     into.Add(New KeyValuePair(Of String, IElement)(child.TextContent, child.ParentElement))
+                ElseIf TypeOf child Is IHtmlStyleElement Then
+                    Continue For
                 ElseIf TypeOf child Is IHtmlImageElement Then
                     into.Add(New KeyValuePair(Of String, IElement)(If(DirectCast(child, IElement).GetAttribute("alt"), ""), DirectCast(child, IElement)))
                 Else
