@@ -200,12 +200,12 @@ Public Class GeckoChatTests
             c.ReconnectAlert("Lost <link> & more", 1)
             Dim span = Function() Browser(c).Document.GetHtmlElementById("CONRET")?.GetElementsByTagName("span").Last
             Assert.True(WaitFor(Function() span() IsNot Nothing AndAlso span().TextContent.Contains("Reconnect (1s)")))
-            Assert.StartsWith("Lost <link> & more [Reconnect (1s)] [Cancel]", span().TextContent)
+            Assert.StartsWith(ChrW(160) & "Lost <link> & more [Reconnect (1s)] [Cancel]", span().TextContent)
             Dim row = Rows(c).Last
             Assert.True(WaitFor(Function() result.HasValue, 5000))
             Assert.True(result.Value)
             ' the message is put back as it was, without the links, and the line is no longer the notice
-            Assert.Equal("Lost <link> & more", row.GetElementsByTagName("span").Last.TextContent)
+            Assert.Equal(ChrW(160) & "Lost <link> & more", row.GetElementsByTagName("span").Last.TextContent)
             Assert.Null(Browser(c).Document.GetHtmlElementById("CONRET"))
         End Using
     End Sub
@@ -221,12 +221,12 @@ Public Class GeckoChatTests
             c.BadPassAlert(ChatType.ServiceError, "BNCS", "Bad <password> & more", 41, "al", "old", "new")
             Dim span = Function() Browser(c).Document.GetHtmlElementById("BADPASS")?.GetElementsByTagName("span").Last
             Assert.True(WaitFor(Function() span() IsNot Nothing AndAlso span().TextContent.Contains("(")))
-            Assert.Matches("^Bad <password> & more \[Continue \(\d+s\)\] \[", span().TextContent)
+            Assert.Matches("^\u00A0Bad <password> & more \[Continue \(\d+s\)\] \[", span().TextContent)
             Dim row = Rows(c).Last
             Assert.True(WaitFor(Function() result IsNot Nothing, 5000))
             Assert.Equal({41, 3}, {result.ID, result.Response})
             Assert.Equal({"al", "new", "old"}, {result.Username, result.Password, result.OldPassword})
-            Assert.Equal("Bad <password> & more", row.GetElementsByTagName("span").Last.TextContent)
+            Assert.Equal(ChrW(160) & "Bad <password> & more", row.GetElementsByTagName("span").Last.TextContent)
             ' A prompt counting down on Cancel (the wrong-password one of the SRP log-on) ends in Cancel.
             result = Nothing
             c.BadPassAlert(ChatType.ServiceError, "BNCS", "Wrong password", 50, "al", "old", "")

@@ -66,6 +66,8 @@ Partial Public Class GeckoChat
             ' The notice is only added here. The timer ticks fill in the links and the countdown.
             AddChat(ChatType.ServiceError, My.Resources.PROTOCOL_BNCS, ReconnectMessage, "CONRET")
             HTMLizeMessage(ReconnectMessage)
+            ' The countdown rewrites the message's span, so it keeps the space AddChat puts after the name.
+            ReconnectMessage = "&nbsp;" & ReconnectMessage
             tmrReconnect.Start()
         End If
     End Sub
@@ -157,6 +159,7 @@ Partial Public Class GeckoChat
             BadPassPass = sNewPassword
             AddChat(ctType, sName, sMessage, "BADPASS")
             HTMLizeMessage(BadPassMessage)
+            If Not String.IsNullOrEmpty(sName) Then BadPassMessage = "&nbsp;" & BadPassMessage
             tmrBadPass.Start()
         End If
     End Sub
