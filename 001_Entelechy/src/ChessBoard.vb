@@ -618,6 +618,9 @@ Public Class ChessBoard
                 ' before any game-over prompt or NewGame event.
                 RaiseEvent MadeMove(Me, New MoveArgs(sMove))
 
+                ' The square lets go of the mouse first: the game-over question waits for its answer, and the
+                ' next click must reach the question rather than this square.
+                pSel.Capture = False
                 'Handle Move
                 Call HandleMove(moveRet, True)
 
