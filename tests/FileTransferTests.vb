@@ -82,8 +82,20 @@ Public Class FileTransferTests
         Assert.Equal(Color.Blue.ToArgb(), IconTests.Pixel(New Bitmap(New MemoryStream(File.ReadAllBytes(png))), 5, 5))
 
         Dim a As BnetClient = NewClient("alice", "secret1")
+        ' The client in a tab beside another whose user list still shows the old icon: both lists follow the rebuilt cache.
+        Dim b As New BnetClient
+        b.lvUsers.SmallImageList = New ImageList With {.ImageSize = New Size(28, 14), .ColorDepth = ColorDepth.Depth32Bit}
+        b.lvUsers.SmallImageList.Images.Add("STAR", New Bitmap(New MemoryStream(File.ReadAllBytes(png))))
+        b.lvUsers.Items.Add("bob", "bob", "STAR")
+        Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
+        a.Parent.Controls.Add(tabs)
+        For Each c As BnetClient In {a, b}
+            tabs.TabPages.Add(New TabPage With {.Tag = c})
+            tabs.TabPages(tabs.TabPages.Count - 1).Controls.Add(c)
+        Next
         a.BNCS_Connect()
         Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("icons are rebuilt") AndAlso a.lvUsers.SmallImageList IsNot Nothing AndAlso a.lvUsers.SmallImageList.Images.ContainsKey("STAR")), ChatText(a.gChat))
+        Assert.True(WaitFor(Function() Color.FromArgb(IconTests.Pixel(b.lvUsers.SmallImageList.Images("STAR"), 5, 5)).R > 200))
         Assert.Equal(ServedTime, File.GetLastWriteTimeUtc(stored))
         Assert.Equal(Color.Red.ToArgb(), IconTests.Pixel(New Bitmap(New MemoryStream(File.ReadAllBytes(png))), 5, 5))
         Assert.Equal(Color.Red.ToArgb(), IconTests.Pixel(a.lvUsers.SmallImageList.Images("STAR"), 5, 5))

@@ -68,7 +68,7 @@ Public Class MainWindowTests
             Dim c As BnetClient = CType(Main.tbsProfiles.SelectedTab.Tag, BnetClient)
             Assert.True(WaitFor(Function() c.gChat.IsLoaded))
             Main.mnuHelpChat.PerformClick()
-            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time", "/f ", "/away"}
+            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time", "/f add/remove/list name (/friends; a, r, l): the friends list", "/away"}
                 Assert.Contains(cmd, ChatText(c.gChat))
             Next
             Assert.DoesNotContain("/ignore", ChatText(c.gChat))

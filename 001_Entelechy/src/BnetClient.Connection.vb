@@ -222,6 +222,7 @@ Partial Public Class BnetClient
     Private Sub Dropped(ByVal Message As String)
         _Channel = String.Empty
         lvUsers.Items.Clear()
+        HideAd()
         SetStatus(STATUS_DISCONNECTED)
         If UserClosed Then
             gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, Message)

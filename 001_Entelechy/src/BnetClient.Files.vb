@@ -86,9 +86,18 @@ Partial Public Class BnetClient
                                 Report(GeckoChat.ChatType.ServiceError, "Could not fetch " & IconsFile & ": " & Result)
                             Else
                                 Report(GeckoChat.ChatType.ServiceInfo, "A newer " & IconsFile & " was received; the icons are rebuilt.")
-                                If IsHandleCreated AndAlso Not IsDisposed Then BeginInvoke(New MethodInvoker(AddressOf RefreshUserIcons))
+                                If IsHandleCreated AndAlso Not IsDisposed Then BeginInvoke(New MethodInvoker(AddressOf RefreshAllUserIcons))
                             End If
                         End Sub)
+    End Sub
+
+    ''' <summary>Reloads the user lists of all tabs (they share the cache), or this client's alone outside a tab.</summary>
+    Private Sub RefreshAllUserIcons()
+        Dim Tabs As TabControl = TryCast(Parent?.Parent, TabControl)
+        If Tabs Is Nothing Then RefreshUserIcons() : Exit Sub
+        For Each Tab As TabPage In Tabs.TabPages
+            If TypeOf Tab.Tag Is BnetClient Then DirectCast(Tab.Tag, BnetClient).RefreshUserIcons()
+        Next
     End Sub
 
     ''' <summary>Reloads the user list's icons from the rebuilt cache.</summary>
@@ -164,6 +173,7 @@ Partial Public Class BnetClient
             Controls.Add(picAd)
         End If
         picAd.Image = Banner
+        picAd.Visible = True
         picAd.Height = Banner.Height
         AdID = ID
         AdLink = Link
@@ -175,6 +185,11 @@ Partial Public Class BnetClient
         p.InsertCString(Link)
         Send(p)
         CheckAd()
+    End Sub
+
+    ''' <summary>Offline: the banner is hidden until the next ad is shown.</summary>
+    Private Sub HideAd()
+        If picAd IsNot Nothing Then picAd.Visible = False
     End Sub
 
     Private Sub picAd_Click(sender As Object, e As EventArgs) Handles picAd.Click

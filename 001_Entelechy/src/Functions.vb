@@ -168,7 +168,7 @@ Public Module Functions
         Dim Lines() As String = {"/join channel (/j): join a channel", "/w name text (/m, /whisper, /msg): whisper a user",
                                  "/me text (/emote): emote", "/whois name (/where, /whereis): where a user is",
                                  "/whoami: who and where you are", "/time: the server's time",
-                                 "/f add|remove|list name (/friends; a, r, l): the friends list", "/away [text]: toggle away",
+                                 "/f add/remove/list name (/friends; a, r, l): the friends list", "/away [text]: toggle away",
                                  "/ignore name (/squelch): hide a user's lines", "/unignore name (/unsquelch): show them again"}
         Dim Pages As Integer = (Lines.Length + PageSize - 1) \ PageSize
         If Page < 0 OrElse Page >= Pages Then
