@@ -105,6 +105,7 @@ Public Class WebTests
         Assert.Contains("summary=boom", report)
         Assert.Contains("Operating system: ", report)
         Assert.Contains("Memory: ", report)
+        Assert.DoesNotContain(" 0 B in use", report)
         Assert.Contains("description=nice work", Uri.UnescapeDataString(posts(2).Replace("+", " ")))
     End Sub
 

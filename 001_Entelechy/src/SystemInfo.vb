@@ -75,7 +75,7 @@ Public Class SystemInfo
                          Format(My.Computer.Info.AvailablePhysicalMemory / My.Computer.Info.TotalPhysicalMemory, "#00%"), _
                          ByteSize(My.Computer.Info.TotalVirtualMemory), _
                          Format(My.Computer.Info.AvailableVirtualMemory / My.Computer.Info.TotalVirtualMemory, "#00%"), _
-                         ByteSize(Environment.WorkingSet))
+                         ByteSize(Process.GetCurrentProcess.WorkingSet64))
     End Function
     Public Function Drives() As String
         Dim output As String = String.Empty
