@@ -103,6 +103,21 @@ Public Class FileTransferTests
     End Sub
 
     <Fact>
+    Public Sub TheAdShowsAndIsHiddenWhenTheProfileGoesOffline()
+        Using banner As New Bitmap(40, 10)
+            banner.Save(Path.Combine(Folder, "ad.png"), Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllText(Path.Combine(Folder, "ads.txt"), "ad.png http://ads.example/")
+        Dim a As BnetClient = NewClient("alice", "secret1")
+        a.Config.Display.GetAds = True
+        a.BNCS_Connect()
+        Dim ad As Func(Of PictureBox) = Function() a.Controls.OfType(Of PictureBox).FirstOrDefault
+        Assert.True(WaitFor(Function() ad() IsNot Nothing AndAlso ad().Visible), ChatText(a.gChat))
+        a.BNCS_Disconnect(False)
+        Assert.False(ad().Visible)
+    End Sub
+
+    <Fact>
     Public Sub TheBanHelperAsksForFilesUntilTheServerRefuses()
         Dim a As BnetClient = NewClient("alice", "secret1")
         a.ReadyBan()
