@@ -3,7 +3,7 @@
 ' control, and its document is a real HTML DOM parsed by AngleSharp (see GeckoDom.vb), laid out as plain rows
 ' (GeckoLayout.vb). The control paints nothing of the page itself; it is repainted (Invalidate) whenever the page
 ' changes or scrolls, so a subclass's OnPaint can draw it. Mouse events go to the element whose text is under the
-' pointer; the wheel scrolls the page.
+' pointer, and the title of the element there shows as a tooltip; the wheel scrolls the page.
 '
 ' How Navigate finds a page (dir = the folder given to Xpcom.Initialize):
 '   chrome://entelechy/content/X  ->  dir/chrome/content/X
@@ -163,6 +163,7 @@ Namespace Gecko
         Private Shared ReadOnly s_Scheme As New Regex("^[A-Za-z][A-Za-z0-9+.-]+:")
 
         Private m_Document As GeckoDocument
+        Private ReadOnly m_Tip As New ToolTip
         Private m_Pending As Integer
 
         Public Event DocumentCompleted As EventHandler
@@ -330,7 +331,19 @@ Namespace Gecko
 
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
-            RaiseEvent DomMouseMove(Me, MouseEvent(e))
+            Dim args As DomMouseEventArgs = MouseEvent(e)
+            ShowTitle(args.Target)
+            RaiseEvent DomMouseMove(Me, args)
+        End Sub
+
+        ''' <summary>As a browser does: the title of the element under the pointer, or of the nearest one around it, as the tooltip.</summary>
+        Private Sub ShowTitle(target As GeckoHtmlElement)
+            Dim title As String = Nothing
+            Do While target IsNot Nothing AndAlso title Is Nothing
+                title = target.GetAttribute("title")
+                target = target.Parent
+            Loop
+            If m_Tip.GetToolTip(Me) <> If(title, String.Empty) Then m_Tip.SetToolTip(Me, title)
         End Sub
 
         Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
