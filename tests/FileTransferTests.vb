@@ -82,12 +82,39 @@ Public Class FileTransferTests
         Assert.Equal(Color.Blue.ToArgb(), IconTests.Pixel(New Bitmap(New MemoryStream(File.ReadAllBytes(png))), 5, 5))
 
         Dim a As BnetClient = NewClient("alice", "secret1")
+        ' The client in a tab beside another whose user list still shows the old icon: both lists follow the rebuilt cache.
+        Dim b As New BnetClient
+        b.lvUsers.SmallImageList = New ImageList With {.ImageSize = New Size(28, 14), .ColorDepth = ColorDepth.Depth32Bit}
+        b.lvUsers.SmallImageList.Images.Add("STAR", New Bitmap(New MemoryStream(File.ReadAllBytes(png))))
+        b.lvUsers.Items.Add("bob", "bob", "STAR")
+        Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
+        a.Parent.Controls.Add(tabs)
+        For Each c As BnetClient In {a, b}
+            tabs.TabPages.Add(New TabPage With {.Tag = c})
+            tabs.TabPages(tabs.TabPages.Count - 1).Controls.Add(c)
+        Next
         a.BNCS_Connect()
         Assert.True(WaitFor(Function() ChatText(a.gChat).Contains("icons are rebuilt") AndAlso a.lvUsers.SmallImageList IsNot Nothing AndAlso a.lvUsers.SmallImageList.Images.ContainsKey("STAR")), ChatText(a.gChat))
+        Assert.True(WaitFor(Function() Color.FromArgb(IconTests.Pixel(b.lvUsers.SmallImageList.Images("STAR"), 5, 5)).R > 200))
         Assert.Equal(ServedTime, File.GetLastWriteTimeUtc(stored))
         Assert.Equal(Color.Red.ToArgb(), IconTests.Pixel(New Bitmap(New MemoryStream(File.ReadAllBytes(png))), 5, 5))
         Assert.Equal(Color.Red.ToArgb(), IconTests.Pixel(a.lvUsers.SmallImageList.Images("STAR"), 5, 5))
         Assert.Equal("STAR", a.lvUsers.Items("alice").ImageKey)
+    End Sub
+
+    <Fact>
+    Public Sub TheAdShowsAndIsHiddenWhenTheProfileGoesOffline()
+        Using banner As New Bitmap(40, 10)
+            banner.Save(Path.Combine(Folder, "ad.png"), Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllText(Path.Combine(Folder, "ads.txt"), "ad.png http://ads.example/")
+        Dim a As BnetClient = NewClient("alice", "secret1")
+        a.Config.Display.GetAds = True
+        a.BNCS_Connect()
+        Dim ad As Func(Of PictureBox) = Function() a.Controls.OfType(Of PictureBox).FirstOrDefault
+        Assert.True(WaitFor(Function() ad() IsNot Nothing AndAlso ad().Visible), ChatText(a.gChat))
+        a.BNCS_Disconnect(False)
+        Assert.False(ad().Visible)
     End Sub
 
     <Fact>
