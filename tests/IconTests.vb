@@ -8,9 +8,6 @@ Public Class IconTests
     ''' <summary>A fresh AppData; Icons_Temp/Icons_Store keep their first path in Static locals, so those are cleared.</summary>
     Friend Shared Function FreshAppData() As String
         Dim dir As String = NewAppData()
-        For Each f In GetType(modIconHandler).GetFields(BindingFlags.NonPublic Or BindingFlags.Static)
-            If f.Name.StartsWith("$STATIC$get_Icons_") Then f.SetValue(Nothing, Nothing)
-        Next
         Directory.CreateDirectory(Path.Combine(dir, "Store", "icons"))
         Return dir
     End Function

@@ -68,10 +68,6 @@ Public MustInherit Class StandInHost
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Forms
-            ' The windows a client opened (profiles) go with it, so none loads later in another test's folders.
-            For Each o As Form In f.OwnedForms
-                o.Dispose()
-            Next
             f.Dispose()
         Next
         If Not Server.HasExited Then Server.Kill()

@@ -14,6 +14,10 @@ Friend Module TestHost
         t.GetField("mAppData", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, dir)
         t.GetField("mTemp", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, String.Empty)
         t.GetField("mStore", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, String.Empty)
+        ' The icon folders are kept in Static locals (the program's folder never changes); they follow the new one.
+        For Each f In GetType(Entelechy.modIconHandler).GetFields(BindingFlags.NonPublic Or BindingFlags.Static)
+            If f.Name.StartsWith("$STATIC$get_Icons_") Then f.SetValue(Nothing, Nothing)
+        Next
         Return dir
     End Function
 
