@@ -109,6 +109,49 @@ Public Class WebTests
         Assert.Contains("description=nice work", Uri.UnescapeDataString(posts(2).Replace("+", " ")))
     End Sub
 
+    ' J16 after a crash at start: a cut-off ver.xml throws in frmMain_Load with the splash up. The crash dialog's Ignore
+    ' goes on; Profile ▸ Exit then closes the splash, which puts a Settings.bak back and leaves the end to the exit.
+    <Fact>
+    Public Sub AfterACrashAtStartIgnoreGoesOnAndExitRestoresTheBackup()
+        Dim dir As String = NewAppData()
+        File.WriteAllText(Path.Combine(dir, "Settings.xml"), "<SETTINGS><PROFILES/></SETTINGS>")
+        Serve(UpdateURL, "<?xml version=""1.0""?><verfile><updates><file path=""a"" ver=""2")
+        StartupTests.QuietStart()
+        Global.Entelechy.My.MySettings.Default.StartupUpdates = True
+        ' The application framework's part: the splash shown, and a form's exception handed to the crash dialog.
+        Dim app = Global.Entelechy.My.MyProject.Application
+        Dim unhandled As MethodInfo = app.GetType.GetMethod("OnUnhandledException", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim failed As Threading.ThreadExceptionEventHandler =
+            Sub(s, a) unhandled.Invoke(app, {New ApplicationServices.UnhandledExceptionEventArgs(True, a.Exception)})
+        Dim splash As frmSplash = Global.Entelechy.My.MyProject.Forms.frmSplash
+        Dim main As frmMain = Global.Entelechy.My.MyProject.Forms.frmMain
+        Dim ignored As Boolean = False
+        Using ignore As New Timer With {.Interval = 50}
+            AddHandler ignore.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Error in Entelechy").ToList
+                                            ignored = True
+                                            box.Controls(0).Controls.OfType(Of Button).First(Function(b) b.Text = "Ignore and Continue").PerformClick()
+                                        Next
+                                    End Sub
+            AddHandler Application.ThreadException, failed
+            Try
+                splash.Show()
+                ignore.Start()
+                main.Show()
+                Assert.True(ignored)
+                Assert.True(main.Visible AndAlso splash.Visible)
+                File.WriteAllText(Path.Combine(dir, "Settings.bak"), StartupTests.TwoProfiles)
+                main.mnuProfileExit.PerformClick()
+                Assert.True(splash.IsDisposed AndAlso main.IsDisposed)
+                Assert.Contains("alice", File.ReadAllText(Path.Combine(dir, "Settings.xml")))
+                Assert.False(File.Exists(Path.Combine(dir, "Settings.bak")))
+            Finally
+                RemoveHandler Application.ThreadException, failed
+                Global.Entelechy.My.MySettings.Default.StartupUpdates = False
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ALinkGetsThePagesTitleAndAnImagesTypeAndSize()
         Dim engine As String = Path.Combine(NewAppData(), "engine")

@@ -41,7 +41,8 @@ Public NotInheritable Class frmSplash
 
     ''' <summary>
     ''' The backup goes back into Settings.xml before End stops the process. The current file must
-    ''' move aside first because RenameFile will not overwrite an existing file.
+    ''' move aside first because RenameFile will not overwrite an existing file. Closed by Application.Exit, the
+    ''' program is already ending: End there would wait (Mono) for finalizers that need the forms Exit holds.
     ''' </summary>
     Private Sub frmSplash_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If My.Computer.FileSystem.FileExists(AppData & "\Settings.bak") Then
@@ -52,7 +53,7 @@ Public NotInheritable Class frmSplash
                 My.Computer.FileSystem.RenameFile(AppData & "\Settings.bak", "Settings.xml")
             End If
         End If
-        End
+        If e.CloseReason <> CloseReason.ApplicationExitCall Then End
     End Sub
 
     Public Sub SetMozVer(ByVal Version As String)
