@@ -12,8 +12,8 @@ Public Class ChessTests
     Implements IDisposable
 
     Private ReadOnly Answerer As New Timer With {.Interval = 50}
-    ''' <summary>The messages of the boxes answered, in order.</summary>
-    Private ReadOnly Asked As New List(Of String)
+    ''' <summary>The messages of the boxes answered, in order, and of those that did not show whole.</summary>
+    Private ReadOnly Asked As New List(Of String), Cut As New List(Of String)
 
     Public Sub New()
         MyBase.New(BnetClient.GameType.STAR, {"Starcraft.exe", "Storm.dll", "Battle.snp"}, "alice", "secret1", "bob", "secret2")
@@ -29,6 +29,7 @@ Public Class ChessTests
                                               box = box.Parent
                                           Loop
                                           Asked.Add(box.Controls.Find("lblMessage", True).First.Text)
+                                          If Not Shown(b) Then Cut.Add(Asked.Last)
                                           Click(b)
                                           Exit Sub
                                       Next
@@ -57,6 +58,17 @@ Public Class ChessTests
     ''' <summary>The board of the game against the opponent, or Nothing.</summary>
     Private Shared Function Board(opponent As String) As ChessBoard
         Return Entelechy.My.MyProject.Forms.frmChessBoard.tbsChess.TabPages.Cast(Of TabPage).Select(Function(p) CType(p.Controls(0), ChessBoard)).FirstOrDefault(Function(c) c.sOpponent = opponent)
+    End Function
+
+    ''' <summary>Whether the control shows whole: inside the client area of each of its parents.</summary>
+    Private Shared Function Shown(c As Control) As Boolean
+        Dim r As Rectangle = c.RectangleToScreen(c.ClientRectangle)
+        Dim p As Control = c.Parent
+        Do Until p Is Nothing
+            If Not p.RectangleToScreen(p.ClientRectangle).Contains(r) Then Return False
+            p = p.Parent
+        Loop
+        Return True
     End Function
 
     ''' <summary>Clicks the control as the mouse does (also where its tab is not the one shown).</summary>
@@ -107,6 +119,29 @@ Public Class ChessTests
         Assert.True(WaitFor(Function() Not ab.IsPlaying AndAlso Not bb.IsPlaying))
         Assert.Equal({"Offer alice a draw?", "bob offers a draw. Accept it?", "The game is a draw."}, Asked.Skip(4).Take(3))
         Assert.True(WaitFor(Function() Asked.Count = 8))
+    End Sub
+
+    ' Every size the combo offers shows the whole board, corner to corner, and the buttons under it; at the smallest the
+    ' rematch question shows whole.
+    <Fact>
+    Public Sub EveryBoardSizeShowsTheWholeBoardAndItsQuestions()
+        Dim a As BnetClient = Online(NewClient("alice", "secret1"))
+        Online(NewClient("bob", "secret2"))
+        a.StartChess("bob")
+        Assert.True(WaitFor(Function() Board("bob") IsNot Nothing))
+        Dim f As frmChessBoard = Entelechy.My.MyProject.Forms.frmChessBoard
+        Dim ab As ChessBoard = Board("bob")
+        Assert.Equal(4, f.cmbSize.Items.Count)
+        For i As Integer = f.cmbSize.Items.Count - 1 To 0 Step -1
+            f.cmbSize.SelectedIndex = i
+            Application.DoEvents()
+            For Each c As Control In {ab.pnlBoard.Controls("pctA8"), ab.pnlBoard.Controls("pctH1"), ab.cmdSave, ab.cmdDraw, ab.cmdResign}
+                Assert.True(Shown(c), c.Name & " at size " & f.cmbSize.Text)
+            Next
+        Next
+        Assert.True(f.AskForRematch("bob"))
+        Assert.Equal("bob wants to play again. Start a new game?", Asked.Last)
+        Assert.Empty(Cut)
     End Sub
 
     ' A game saved as Black is resumed; whispers that are not moves stay chat; a resignation ends it on both sides.

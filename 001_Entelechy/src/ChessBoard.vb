@@ -78,6 +78,9 @@ Public Class ChessBoard
         End Get
         Set(ByVal value As Byte)
             bMySize = value
+            ' The board spans the three columns above the buttons, and Mono does not widen the auto-sized middle one
+            ' for it: the middle column takes the board's width beyond the two fixed ones of 75.
+            pnlChessControl.ColumnStyles(1) = New ColumnStyle(SizeType.Absolute, value * 8 - 150)
             ' Redraws straight away so every square and icon takes the new size.
             Call DrawBoard()
         End Set

@@ -188,6 +188,8 @@ Public Class MessageFrame
             ' start at 1.
             oBox.Tag = 0
             oTop.Controls.add(oBox)
+            ' A message wider than its host (the 256 chess board) wraps, so the box and its buttons stay whole.
+            If oBox.Width > oTop.Width Then lblMessage.MaximumSize = New Size(lblMessage.Width - (oBox.Width - oTop.Width), 0)
             ' Centres the box on its host. For example, a host 400 high and a box 120 high give
             ' Top = 200 - 60 = 140.
             oBox.Top = (oTop.Height / 2) - (oBox.Height / 2)
