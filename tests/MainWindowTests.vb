@@ -61,21 +61,21 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ' Help ▸ Chat lists every command the server takes; a page past the last says so. The tabs show their tooltips.
     <Fact>
-    Public Sub HelpChatListsTheCommandsPageByPage()
+    Public Sub HelpChatListsEveryCommandAndTheTabsShowTheirTooltips()
         StartMain()
         Try
             Dim c As BnetClient = CType(Main.tbsProfiles.SelectedTab.Tag, BnetClient)
             Assert.True(WaitFor(Function() c.gChat.IsLoaded))
             Main.mnuHelpChat.PerformClick()
-            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time", "/f add/remove/list name (/friends; a, r, l): the friends list", "/away"}
+            For Each cmd As String In {"/join", "/w ", "/me ", "/whois", "/whoami", "/time", "/f add/remove/list name (/friends; a, r, l): the friends list", "/away", "/ignore", "/unignore"}
                 Assert.Contains(cmd, ChatText(c.gChat))
             Next
-            Assert.DoesNotContain("/ignore", ChatText(c.gChat))
             ShowHelp(c, 1)
-            Assert.Contains("/unignore", ChatText(c.gChat))
-            ShowHelp(c, 2)
-            Assert.Contains("There is no help page 3", ChatText(c.gChat))
+            Assert.Contains("There is no help page 2", ChatText(c.gChat))
+            Assert.True(Main.tbsProfiles.ShowToolTips)
+            Assert.True(WaitFor(Function() Main.tbsProfiles.TabPages(0).ToolTipText = "Offline"))
         Finally
             Main.Close()
         End Try

@@ -648,7 +648,7 @@ Partial Public Class BnetClient
             p.InsertCString(_Config.Account.EMail)
             Send(p)
         Else
-            gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "The server asks for an e-mail address for this account: Profile > Options > Change e-mail.")
+            gChat.AddChat(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, "The server asks for an e-mail address for this account: Profile > Account > Change e-mail.")
         End If
     End Sub
 

@@ -162,9 +162,9 @@ Public Module Functions
         Return Date.FromFileTime(CLng((CULng(High) << 32) Or Low))
     End Function
 
-    ''' <summary>Writes a page of the chat help (the commands the server takes, eight a page; page 0 first) into a client's chat view.</summary>
+    ''' <summary>Writes a page of the chat help (the commands the server takes, ten a page; page 0 first) into a client's chat view.</summary>
     Public Sub ShowHelp(ByVal Client As BnetClient, ByVal Page As Integer)
-        Const PageSize As Integer = 8
+        Const PageSize As Integer = 10
         Dim Lines() As String = {"/join channel (/j): join a channel", "/w name text (/m, /whisper, /msg): whisper a user",
                                  "/me text (/emote): emote", "/whois name (/where, /whereis): where a user is",
                                  "/whoami: who and where you are", "/time: the server's time",

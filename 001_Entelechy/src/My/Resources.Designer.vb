@@ -559,7 +559,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Enter the current password and the new password for this account..
+        '''  Looks up a localized string similar to Enter the new password for this account..
         '''</summary>
         Friend ReadOnly Property MAIN_CHANGE_PASSWORD() As String
             Get
