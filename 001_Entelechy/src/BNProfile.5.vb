@@ -100,9 +100,10 @@ Partial Public Class BNProfile
 
     Private Shared Function IsExternalAddress(url As String) As Boolean
         Dim address As Uri = Nothing
-        ' Only absolute URIs that are not file paths or UNC shares pass. "C:\x" parses as a file
+        ' Only absolute http and https URIs that are not file paths or UNC shares pass. "C:\x" parses as a file
         ' URI and is rejected, and relative text fails TryCreate.
-        Return Uri.TryCreate(url, UriKind.Absolute, address) AndAlso Not address.IsFile AndAlso Not address.IsUnc
+        Return Uri.TryCreate(url, UriKind.Absolute, address) AndAlso Not address.IsFile AndAlso Not address.IsUnc AndAlso
+            (address.Scheme = Uri.UriSchemeHttp OrElse address.Scheme = Uri.UriSchemeHttps)
     End Function
 
     Private Sub mnuRichText_Click(sender As Object, e As EventArgs) Handles mnuRichText.Click
