@@ -102,7 +102,7 @@ Public Class BitBuffer
 
     Public Overrides Function ToString() As String
         Dim tmpString As String = String.Empty
-        For Each b As Byte In Me.bOut
+        For Each b As Byte In If(Me.bOut, New Byte() {})
             tmpString += StrDup((8 - Convert.ToString(b, 2).Length), "0") + Convert.ToString(b, 2) + " "
         Next
         Return tmpString
