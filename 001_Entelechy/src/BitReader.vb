@@ -53,7 +53,7 @@ Public Class BitReader
     Public Sub EraseTo(ByVal Position As ULong)
         If bitData.Length - 1 < Position Then
             bIn = Nothing
-            bitData = Nothing
+            bitData = New System.Collections.BitArray(0)
             lPos = 0
         Else
             Dim tmp As Long = Math.Floor(Position / 8)
