@@ -108,6 +108,11 @@ Public Class ChessTests
         Assert.Equal("pctA8", ab.pnlBoard.GetControlFromPosition(0, 0).Name)
         Assert.Equal("pctH1", bb.pnlBoard.GetControlFromPosition(0, 0).Name)
         Play(ab, "F2", "F3", bb)
+        ' a move the board refuses leaves the turn with the opponent
+        Dim turn As String = ab.lblTurn.Text
+        b.SendMessage("/w alice e7 e4")
+        Assert.True(WaitFor(Function() ab.lblMove.Text = "e7 e4"))
+        Assert.Equal(turn, ab.lblTurn.Text)
         Play(bb, "E7", "E5", ab)
         Play(ab, "G2", "G4", bb)
         Click(bb, "D8")

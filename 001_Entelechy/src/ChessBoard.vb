@@ -163,7 +163,10 @@ Public Class ChessBoard
         'Draw Icon from DLL
         Dim objResources As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(IO.Path.Combine(Application.StartupPath, "ChessPieces.dll"))
         Dim pieceresCur As System.IO.Stream = objResources.GetManifestResourceStream("ChessPieces." & "I" & bMySize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
-        Return New Cursor(pieceresCur)
+        If pieceresCur Is Nothing Then Return Cursors.Default
+        Using pieceresCur
+            Return New Cursor(pieceresCur)
+        End Using
     End Function
 
     ''' <summary>
@@ -189,13 +192,19 @@ Public Class ChessBoard
 
                     'Empty?
                     If ty = clsChess.PieceType.Nothing Then
+                        Dim oldImg As Image = pct.Image
                         pct.Image = Nothing
+                        If oldImg IsNot Nothing Then oldImg.Dispose()
                         pct.SizeMode = PictureBoxSizeMode.Normal
                         pct.BackColor = IIf(pct.Tag = 1, colorBlack, colorWhite)
                         Call ttPiece.SetToolTip(pct, String.Empty)
                     Else
                         'Get Image & Set to Cell
-                        pct.Image = GetPieceIco(col, ty).ToBitmap
+                        Dim oldImg As Image = pct.Image
+                        Using ico As Icon = GetPieceIco(col, ty)
+                            pct.Image = ico.ToBitmap
+                        End Using
+                        If oldImg IsNot Nothing Then oldImg.Dispose()
                         pct.SizeMode = PictureBoxSizeMode.Normal
                         Call ttPiece.SetToolTip(pct, ty.ToString)
 
@@ -312,6 +321,7 @@ Public Class ChessBoard
                 mFrame.MsgBox(Me, Functions.ResString(ResMan.GetString("MSG_CORRUPTSAVE"), sOpponent), MsgBoxStyle.Critical, ResMan.GetString("MSG_CORRUPTSAVE_TITLE"), Nothing, Nothing, Nothing)
             End Using
             My.Computer.FileSystem.DeleteFile(AppStore & "\Chess\" & Functions.ValidFile(sOpponent) & ".chs")
+            cChess = Nothing
             Exit Sub
         End If
 
@@ -505,12 +515,12 @@ Public Class ChessBoard
         'Redraw Pieces + Turn
         Call DrawBoard()
 
-        lblTurn.Text = ResMan.GetString("lblTurn.Yours")
         ' In the pawn branch this shows the move with its trailing marks already removed.
         lblMove.Text = Move
 
         'If moved, say so
         If moveRet And clsChess.MoveTypes.Move Then
+            lblTurn.Text = ResMan.GetString("lblTurn.Yours")
             Call HandleMove(moveRet, False)
             bMyTurn = True
             Return True
@@ -524,6 +534,7 @@ Public Class ChessBoard
     'Used to Select & Move Pieces
     Dim bMoving As Boolean
     Dim selPiece As clsChess.PiecePos
+    Dim curPiece As Cursor
 
     ''' <summary>
     ''' The first click picks up one of your own pieces and highlights its moves. The second click
@@ -544,6 +555,8 @@ Public Class ChessBoard
 
         If bMoving Then
             Cursor = Cursors.Default
+            If curPiece IsNot Nothing AndAlso curPiece IsNot Cursors.Default Then curPiece.Dispose()
+            curPiece = Nothing
 
             'Initiate Move Positions
             Dim pttPos As clsChess.PiecePos = selPiece
@@ -686,7 +699,8 @@ Public Class ChessBoard
                 ' The piece is hidden from its square and follows the mouse as the cursor until
                 ' the second click.
                 pSel.Image = Nothing
-                Cursor = GetPieceCur(col, ty)
+                curPiece = GetPieceCur(col, ty)
+                Cursor = curPiece
             End If
         End If
     End Sub
