@@ -53,6 +53,7 @@ Partial Public Class GeckoChat
                                     ' and the last keeps "Hi".
                                     Dim TrimmedHTML As String = Result.Substring(InStr(Result, "<title", CompareMethod.Text) + 5)
                                     TrimmedHTML = TrimmedHTML.Substring(InStr(TrimmedHTML, ">", CompareMethod.Text))
+                                    If InStr(TrimmedHTML, "</title>", CompareMethod.Text) = 0 Then Exit Sub
                                     TrimmedHTML = TrimmedHTML.Substring(0, InStr(TrimmedHTML, "</title>", CompareMethod.Text) - 1)
 
                                     Dim HTMLentry As DBList
@@ -140,7 +141,6 @@ Partial Public Class GeckoChat
                             OtherEntry.URL = e.UserState
                             OtherEntry.Title = String.Concat(webClient.ResponseHeaders("Content-Type"), " (", ByteSize(Result.Length), ")")
                             OtherEntry.Type = 0
-                            TitleList.Add(OtherEntry)
                             ' An empty or "0" body is still reported, with the Content-Type and
                             ' size as its title.
                             If Not (String.IsNullOrEmpty(Result) Or Result = "0") Then
@@ -180,6 +180,7 @@ Partial Public Class GeckoChat
                                     RaiseEvent UpdateHTMLTitle(OtherEntry.URL, OtherEntry.Title)
                                 End If
                             Else
+                                TitleList.Add(OtherEntry)
                                 RaiseEvent UpdateHTMLTitle(OtherEntry.URL, OtherEntry.Title)
                             End If
                     End Select
@@ -191,6 +192,7 @@ Partial Public Class GeckoChat
                         If InStr(Result, "<title", CompareMethod.Text) > 0 Then
                             Dim TrimmedHTML As String = Result.Substring(InStr(Result, "<title", CompareMethod.Text) + 5)
                             TrimmedHTML = TrimmedHTML.Substring(InStr(TrimmedHTML, ">", CompareMethod.Text))
+                            If InStr(TrimmedHTML, "</title>", CompareMethod.Text) = 0 Then Exit Sub
                             TrimmedHTML = TrimmedHTML.Substring(0, InStr(TrimmedHTML, "</title>", CompareMethod.Text) - 1)
 
                             Dim HTMLentry As DBList
@@ -205,7 +207,6 @@ Partial Public Class GeckoChat
                             End If
                             HTMLentry.Title = HTMLentry.Title.Replace("&", "&&")
                             HTMLentry.Type = 4 'YouTube
-                            TitleList.Add(HTMLentry)
                             Dim dt As Uri
                             Try
                                 If e.UserState.ToString.Contains("://") Then
