@@ -259,6 +259,9 @@ Public Class GeckoChatTests
             Assert.False(green())
             c.ToggleJoinLeave(True)
             Assert.True(green())
+            ' a keyword font size is painted at the default size
+            c.SetCSS("body { font-size: large; }")
+            Assert.True(green())
         End Using
     End Sub
 

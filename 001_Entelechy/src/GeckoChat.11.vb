@@ -46,14 +46,14 @@ Partial Public Class GeckoChat
                         e.Graphics.Clear(ColorStrToColor(BackgroundColor))
                         Dim sBackgroundImage As String = item.Styles.Find("background-image").Value
                         If Not String.IsNullOrEmpty(sBackgroundImage) AndAlso sBackgroundImage.StartsWith("url", True, Nothing) Then
-                            sBackgroundImage = sBackgroundImage.Substring(sBackgroundImage.IndexOf("(""") + 2)
-                            sBackgroundImage = sBackgroundImage.Substring(0, sBackgroundImage.LastIndexOf(""")"))
-                            sBackgroundImage = sBackgroundImage.Substring(sBackgroundImage.IndexOf("://") + 3)
+                            sBackgroundImage = sBackgroundImage.Substring(sBackgroundImage.IndexOf("(") + 1)
+                            sBackgroundImage = sBackgroundImage.Substring(0, sBackgroundImage.LastIndexOf(")")).Trim().Trim(""""c, "'"c)
+                            If sBackgroundImage.Contains("://") Then sBackgroundImage = sBackgroundImage.Substring(sBackgroundImage.IndexOf("://") + 3)
                             sBackgroundImage = sBackgroundImage.Replace("\'", "'")
                             sBackgroundImage = sBackgroundImage.Replace("%20", " ")
                             sBackgroundImage = sBackgroundImage.Replace("/", "\")
                             If My.Computer.FileSystem.FileExists(sBackgroundImage) Then
-                                Dim img As Image = Bitmap.FromFile(sBackgroundImage)
+                                Using img As Image = Bitmap.FromFile(sBackgroundImage)
                                 Dim X As Integer
                                 Dim Y As Integer
                                 Dim W As Integer
@@ -71,6 +71,7 @@ Partial Public Class GeckoChat
                                     X = (DisplayRectangle.Width - W) / 2
                                 End If
                                 e.Graphics.DrawImage(img, New Rectangle(X, Y, W, H), New Rectangle(Point.Empty, img.Size), GraphicsUnit.Pixel)
+                                End Using
                             End If
                         End If
                         Dim sFontFamily As String = item.Styles.Find("font-family").Value
@@ -79,16 +80,21 @@ Partial Public Class GeckoChat
                         If String.IsNullOrEmpty(fontSize) Then fontSize = "11pt"
                         Dim sngFontSize As Single
                         Dim fontSizeType As String
-                        ' A size ending in % has a one-character unit. Every other size must end
-                        ' in a two-letter unit, because the last two characters are cut off before
-                        ' parsing the number.
+                        ' A size ending in % has a one-character unit. Other sizes end in a
+                        ' two-letter unit, a bare number is taken as points, and anything else
+                        ' falls back to 11pt.
                         If fontSize.EndsWith("%") Then
                             fontSizeType = "%"
                             sngFontSize = CSng(fontSize.Substring(0, fontSize.Length - 1))
-                        Else
+                        ElseIf Single.TryParse(fontSize, sngFontSize) Then
+                            fontSizeType = ""
+                        ElseIf fontSize.Length > 2 AndAlso Single.TryParse(fontSize.Substring(0, fontSize.Length - 2), sngFontSize) Then
                             fontSizeType = fontSize.Substring(fontSize.Length - 2, 2)
-                            sngFontSize = Single.Parse(fontSize.Substring(0, fontSize.Length - 2))
+                        Else
+                            fontSizeType = "pt"
+                            sngFontSize = 11
                         End If
+                        fntText.Dispose()
                         Select Case fontSizeType.ToLower()
                             Case "%"
                                 ' Percent is taken relative to 10pt, so "150%" gives 15pt. Below,
@@ -221,6 +227,7 @@ Partial Public Class GeckoChat
                     y += node.ParentElement.ClientHeight + 4
                 Next
             End If
+            fntText.Dispose()
             ' The base handler runs after the custom drawing, so Paint subscribers draw on top of
             ' it.
             MyBase.OnPaint(e)

@@ -78,7 +78,9 @@ Namespace Gecko
             If values.ContainsKey("font-family") AndAlso values("font-family").Length > 0 Then family = values("font-family")
             If values.ContainsKey("font-size") AndAlso values("font-size").Length > 0 Then size = values("font-size")
             Dim unit As String = If(size.EndsWith("%"), "%", size.Substring(size.Length - 2).ToLower())
-            Dim number As Single = Single.Parse(size.Substring(0, size.Length - unit.Length))
+            Dim number As Single
+            ' A size it cannot read (a keyword such as "large") is left at the default, as a browser drops it.
+            If Not Single.TryParse(size.Substring(0, size.Length - unit.Length), number) Then Return New Font(family, 11, GraphicsUnit.Point)
             Select Case unit
                 Case "%" : Return New Font(family, number / 100 * 10, GraphicsUnit.Point)
                 Case "px" : Return New Font(family, number, GraphicsUnit.Pixel)
