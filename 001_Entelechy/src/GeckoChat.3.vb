@@ -137,7 +137,7 @@ Partial Public Class GeckoChat
                     aH = e.Current
                     If String.IsNullOrEmpty(aH.GetAttribute("href")) Then Continue While
                     Dim N As String = aH.GetAttribute("href")
-                    N = N.Substring(1)
+                    N = N.TrimStart("#"c)
                     If Not N.Contains("://") Then N = "http://" & N
                     If String.Compare(N, URL, True) = 0 Then
                         If String.IsNullOrEmpty(Title) Then
@@ -209,7 +209,7 @@ Partial Public Class GeckoChat
                         x = e.Current
                         ' If a "time" attribute cannot be parsed, the outer Catch stops the loop,
                         ' and the remaining timestamps keep their old text.
-                        x.TextContent = TimeValue(x.GetAttribute("time")).ToString(sTimeStampFormat)
+                        x.TextContent = CDate(x.GetAttribute("time")).ToString(sTimeStampFormat)
                     End While
                 End Using
             End If
@@ -306,7 +306,7 @@ Partial Public Class GeckoChat
     Private Sub RedoEmoticons()
         If Not Me.IsLoaded Then Return
         Try
-            If DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).GetElementsByTagName("span").Count > 0 Then
+            If DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).GetElementsByTagName("span").Count > 0 OrElse DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).GetElementsByTagName("div").Count > 0 Then
                 Dim aTB As Boolean = DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).ScrollHeight - DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).ScrollTop < DirectCast(gwBrowse.Document.DocumentElement, GeckoHtmlHtmlElement).OffsetHeight + ScrollGive
                 ' Spans passing HasUserTextClass are rewritten when any exist. Otherwise divs
                 ' passing HasContentsClass are used instead.
