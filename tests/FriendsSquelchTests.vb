@@ -138,6 +138,7 @@ Public Class FriendsSquelchTests
         Dim logB As String = File.ReadAllText(Path.Combine(Dir, "Logs", "B", day))
         Assert.Contains("Logged on as alice", logA)
         Assert.Contains("only for alice", logA)
+        Assert.DoesNotContain(vbCr & vbCr, logA)
         Assert.DoesNotContain("Logged on as alice", logB)
         Assert.Contains("Logged on as bob", logB)
         Assert.Empty(Directory.GetFiles(Path.Combine(Dir, "Logs")))

@@ -134,7 +134,7 @@ Partial Public Class GeckoChat
         ' New rows go just before the last closing table tag. If the file has no such tag, it is
         ' deleted and rebuilt with a fresh header by the recursive call.
         If Content.Contains("  </table>") Then
-            Dim leftlog As String = Content.Substring(0, Content.LastIndexOf("  </table>") - 1)
+            Dim leftlog As String = Content.Substring(0, Content.LastIndexOf("  </table>")).TrimEnd(ControlChars.Cr, ControlChars.Lf)
             Dim rightlog As String = Content.Substring(Content.LastIndexOf("  </table>"))
 
             ' Rows hidden on screen must still be visible in the log file.
