@@ -21,7 +21,9 @@ Public Class ImageComboBox
             x = e.Bounds.X + 2
             y = CInt(e.Bounds.Top + (e.Bounds.Height - bImage.Height) / 2)
             e.Graphics.DrawImage(bImage, x, y)
-            e.Graphics.DrawString(sName, Font, IIf(i.Enabled = 1, New SolidBrush(ForeColor), New SolidBrush(Color.Gray)), New Point(x + bImage.Width - 3, e.Bounds.Top + 2))
+            Using br As New SolidBrush(If(i.Enabled = 1, ForeColor, Color.Gray))
+                e.Graphics.DrawString(sName, Font, br, New Point(x + bImage.Width - 3, e.Bounds.Top + 2))
+            End Using
         End If
         MyBase.OnDrawItem(e)
     End Sub
