@@ -20,12 +20,6 @@ Public Class MessageFrame
                                             ByVal sCmd3 As String) As MsgBoxResult
 
     ''' <summary>
-    ''' Holds the box of the call in progress. The click handler writes the chosen answer into its
-    ''' Tag, and the Finally block in MsgBox disposes it and resets it to Nothing.
-    ''' </summary>
-    Private oBox As GroupBox = Nothing
-
-    ''' <summary>
     ''' Set by Dispose. Both wait loops then return Cancel on their next pass.
     ''' </summary>
     Private bClose As Boolean
@@ -68,6 +62,9 @@ Public Class MessageFrame
         Dim cmdButton1 As Button = Nothing
         Dim cmdButton2 As Button = Nothing
         Dim cmdButton3 As Button = Nothing
+        ' Each call has its own box, so a nested call does not share it. A click writes its answer
+        ' into the Tag of the box that holds the button.
+        Dim oBox As GroupBox = Nothing
 
         Try
             makeGroupBox(oBox)
@@ -78,7 +75,7 @@ Public Class MessageFrame
 
             ' Critical shows the Warning system icon. Any icon style gives the message panel a
             ' second column for the picture.
-            If (Style And MsgBoxStyle.Critical) = MsgBoxStyle.Critical Then
+            If (Style And MsgBoxStyle.Exclamation) = MsgBoxStyle.Critical Then
                 makePnlMsg(pnlMessage, 2)
                 pnlBox.Controls.Add(pnlMessage, 0, 0)
                 makePctIco(pctIco)
@@ -166,8 +163,8 @@ Public Class MessageFrame
             ' A non-empty custom caption replaces the localized text. The button's Name is
             ' unchanged, so the returned answer still follows the style.
             If Not String.IsNullOrEmpty(sCmd1) Then cmdButton1.Text = sCmd1
-            If Not String.IsNullOrEmpty(sCmd2) Then cmdButton2.Text = sCmd2
-            If Not String.IsNullOrEmpty(sCmd3) Then cmdButton3.Text = sCmd3
+            If Not String.IsNullOrEmpty(sCmd2) AndAlso cmdButton2 IsNot Nothing Then cmdButton2.Text = sCmd2
+            If Not String.IsNullOrEmpty(sCmd3) AndAlso cmdButton3 IsNot Nothing Then cmdButton3.Text = sCmd3
 
             ' Buttons fill columns 0 to 2 in order, matching the column count given to
             ' makePnlButtons.
@@ -266,6 +263,7 @@ Public Class MessageFrame
                 lblMessage = Nothing
             End If
             If pctIco IsNot Nothing Then
+                If pctIco.Image IsNot Nothing Then pctIco.Image.Dispose()
                 pctIco.Dispose()
                 pctIco = Nothing
             End If
@@ -281,7 +279,7 @@ Public Class MessageFrame
                 pnlBox.Dispose()
                 pnlBox = Nothing
             End If
-            ' Resetting the field leaves nothing for Dispose or a late click to reach.
+            ' The box goes last, after everything it contains.
             If oBox IsNot Nothing Then
                 oBox.Dispose()
                 oBox = Nothing
@@ -400,7 +398,7 @@ Public Class MessageFrame
                 Debug.Print(sender.Name)
                 value = MsgBoxResult.Ok
         End Select
-        oBox.Tag = value
+        DirectCast(sender, Control).Parent.Parent.Parent.Tag = value
     End Sub
 
 #Region "IDisposable Support"
