@@ -268,6 +268,9 @@ Public Module NumericConversions
     End Function
 
     Public Function TtoD(ByVal inText As String) As String
+        If String.IsNullOrEmpty(inText) Then
+            Return Nothing
+        End If
         Dim outDec As String = String.Empty
         For cnt As Integer = 0 To inText.Length - 1
             Dim currByte As String = inText.Substring(cnt, 1)
