@@ -16,7 +16,7 @@ Public Module SHA
 		lngShift = lngShift And 31
 		lngRight = 32 - lngShift
 		lngLeft = Number << lngShift
-		lngRight = CInt(Number >> lngRight)
+		lngRight = CInt((Number >> lngRight) And Not (-1 << lngShift))
 		Return lngLeft Or lngRight
 	End Function
 
@@ -76,7 +76,7 @@ Public Module SHA
 	Private Sub SHA1Update(ByRef B() As Integer, S As String, Reverse As Boolean, Broken As Boolean)
 		Dim X As Integer
 
-		If Broken = 1 Then
+		If Broken Then
 			' Broken mode only zero-fills to a multiple of 64 chars, with no 0x80 marker and no
 			' length, so an empty string hashes no block and returns the initial state.
 			If Len(S) Mod 64 <> 0 Then S = S & StrDup(64 - (Len(S) Mod 64), vbNullChar)
@@ -84,7 +84,7 @@ Public Module SHA
 			' After the 0x80 marker and 8-byte length the total is a multiple of 64; e.g. 3 chars
 			' get 52 zeros: 3+1+52+8 = 64.
 			Dim Temp As String = Chr(128) & StrDup((128 - (Len(S) Mod 64) - 9) Mod 64, vbNullChar)
-			If Reverse = 1 Then
+			If Reverse Then
 				' 64-bit big-endian bit count: the high word is zero and the low word is
 				' byte-reversed.
 				S = S & Temp & StrDup(4, vbNullChar) & StrReverse(MakeDWORD(CUInt(Len(S) * 8)))
@@ -112,7 +112,7 @@ Public Module SHA
 
 		SHA1Update(B, S, Reverse, Broken)
 
-		If Reverse = 1 Then
+		If Reverse Then
 			For Temp As Integer = 0 To 4
 				B(Temp) = CInt(ReverseVal(CUInt(B(Temp))))
 			Next Temp
