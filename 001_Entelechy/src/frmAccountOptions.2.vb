@@ -319,7 +319,7 @@ Partial Public Class frmAccountOptions
                     Next i
 
                     ReDim Preserve Profiles(UBound(Profiles) - 1)
-                    cmbProfile.Items.Remove(cmbProfile.SelectedItem)
+                    cmbProfile.Items.RemoveAt(cmbProfile.SelectedIndex)
                     ' Removing the selected item leaves no selection, so the first profile is
                     ' chosen if any remain.
                     If cmbProfile.Items.Count > 0 Then cmbProfile.SelectedIndex = 0
