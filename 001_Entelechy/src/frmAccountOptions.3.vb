@@ -412,6 +412,7 @@ Partial Public Class frmAccountOptions
         If frmNew.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             txtStatString.Text = frmNew.txtStatstring.Text
         End If
+        frmNew.Dispose()
     End Sub
 
     Private Sub optCSSBGColor_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optCSSBGColor.CheckedChanged
