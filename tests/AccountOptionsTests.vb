@@ -235,6 +235,11 @@ Public Class AccountOptionsTests
             Assert.Equal("16pt", css.Elements.Find("img.emoticon").Styles.Find("height").Value)
             Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ao.txtCSS.Text, "(?m)^body \{").Count)
 
+            ao.txtCSS.Text = "body { background-image: url(bg.png); }"
+            Assert.True(ao.optCSSBGImage.Checked)
+            Assert.Equal("bg.png", ao.cmdCSSBGImage.Tag)
+            ao.txtCSS.Text = "body { background-image: -moz-linear-gradient(Red, Blue); }"
+            Assert.Equal(Color.Blue.ToArgb, ao.txtCSSBGGradientColor2.SelectedColor.ToArgb)
             ao.txtCSS.Text = "body { font-size: 9pt; background-color: rgba(1,2,3,255); }" & vbCrLf & "a.user { color: red !important; }"
             Assert.Equal("9pt", ao.cmbCSSFontSize.Text)
             Assert.True(ao.optCSSBGColor.Checked)

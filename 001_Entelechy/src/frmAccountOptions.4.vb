@@ -233,6 +233,7 @@ Partial Public Class frmAccountOptions
                             ' No functional colors, so a plain three-way split works. The limit of
                             ' 3 keeps any extra commas in the last part.
                             Params = Split(BGImage, ",", 3)
+                            If Params.Length = 2 Then Params = New String() {"top", Params(0), Params(1)}
                         End If
                     End If
 
@@ -268,11 +269,11 @@ Partial Public Class frmAccountOptions
                 Else
                     If BGImage.StartsWith("url") Then
                         optCSSBGImage.Checked = True
-                        ' This expects url("...") with double quotes and a scheme, which is the
-                        ' form written by cmdCSSBGImage_Click.
-                        BGImage = BGImage.Substring(BGImage.IndexOf("(" & Chr(34)) + 2)
-                        BGImage = BGImage.Substring(0, BGImage.LastIndexOf(Chr(34) & ")"))
-                        BGImage = BGImage.Substring(BGImage.IndexOf("://") + 3)
+                        ' This accepts url(...) with or without quotes and with or without a scheme,
+                        ' including the form written by cmdCSSBGImage_Click.
+                        BGImage = BGImage.Substring(BGImage.IndexOf("(") + 1)
+                        BGImage = BGImage.Substring(0, BGImage.LastIndexOf(")")).Trim().Trim(Chr(34), "'"c)
+                        If BGImage.Contains("://") Then BGImage = BGImage.Substring(BGImage.IndexOf("://") + 3)
                         cmdCSSBGImage.Tag = BGImage
                     Else
                         ' Any other non-gradient image value is shown as solid color mode.
