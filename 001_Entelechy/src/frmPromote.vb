@@ -16,22 +16,22 @@ Public Class frmPromote
         ' Tiles alternate like a board: queen and knight share one colour, bishop and rook the
         ' other. The pattern is swapped for black pieces.
         If bWhite Then
-            pctQueen.Image = GetPieceIco(Color.White, clsChess.PieceType.Queen).ToBitmap
+            pctQueen.Image = GetPieceBmp(Color.White, clsChess.PieceType.Queen)
             pctQueen.BackColor = cWhite
-            pctBishop.Image = GetPieceIco(Color.White, clsChess.PieceType.Bishop).ToBitmap
+            pctBishop.Image = GetPieceBmp(Color.White, clsChess.PieceType.Bishop)
             pctBishop.BackColor = cBlack
-            pctRook.Image = GetPieceIco(Color.White, clsChess.PieceType.Rook).ToBitmap
+            pctRook.Image = GetPieceBmp(Color.White, clsChess.PieceType.Rook)
             pctRook.BackColor = cBlack
-            pctKnight.Image = GetPieceIco(Color.White, clsChess.PieceType.Knight).ToBitmap
+            pctKnight.Image = GetPieceBmp(Color.White, clsChess.PieceType.Knight)
             pctKnight.BackColor = cWhite
         Else
-            pctQueen.Image = GetPieceIco(Color.Black, clsChess.PieceType.Queen).ToBitmap
+            pctQueen.Image = GetPieceBmp(Color.Black, clsChess.PieceType.Queen)
             pctQueen.BackColor = cBlack
-            pctBishop.Image = GetPieceIco(Color.Black, clsChess.PieceType.Bishop).ToBitmap
+            pctBishop.Image = GetPieceBmp(Color.Black, clsChess.PieceType.Bishop)
             pctBishop.BackColor = cWhite
-            pctRook.Image = GetPieceIco(Color.Black, clsChess.PieceType.Rook).ToBitmap
+            pctRook.Image = GetPieceBmp(Color.Black, clsChess.PieceType.Rook)
             pctRook.BackColor = cWhite
-            pctKnight.Image = GetPieceIco(Color.Black, clsChess.PieceType.Knight).ToBitmap
+            pctKnight.Image = GetPieceBmp(Color.Black, clsChess.PieceType.Knight)
             pctKnight.BackColor = cBlack
         End If
     End Sub
@@ -68,7 +68,14 @@ Public Class frmPromote
         Dim Asm = Reflection.Assembly.LoadFile(IO.Path.Combine(Application.StartupPath, "ChessPieces.dll"))
         ' The resource name is built from size, colour and piece, e.g. bSize 32 with a white queen
         ' gives "ChessPieces.I32_W_Queen.ico". Any colour other than White maps to "B".
-        Dim reqStreamPC As IO.Stream = Asm.GetManifestResourceStream("ChessPieces.I" & bSize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
-        Return New Icon(reqStreamPC)
+        Using reqStreamPC As IO.Stream = Asm.GetManifestResourceStream("ChessPieces.I" & bSize & "_" & IIf(pColor = Color.White, "W", "B") & "_" & pType.ToString & ".ico")
+            Return New Icon(reqStreamPC)
+        End Using
+    End Function
+
+    Private Function GetPieceBmp(ByVal pColor As Color, ByVal pType As clsChess.PieceType) As Bitmap
+        Using ico As Icon = GetPieceIco(pColor, pType)
+            Return ico.ToBitmap
+        End Using
     End Function
 End Class
