@@ -135,6 +135,9 @@ Public Class WebTests
                                     End Sub
             AddHandler Application.ThreadException, failed
             Try
+                ' What an earlier test's exit left in the queue goes first, as at a fresh start: the crash dialog's loop
+                ' would take its quit and leave the forms disabled.
+                Application.DoEvents()
                 splash.Show()
                 ignore.Start()
                 main.Show()
