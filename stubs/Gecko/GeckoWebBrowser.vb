@@ -360,13 +360,13 @@ Namespace Gecko
 End Namespace
 
 Namespace Gecko.JQuery
-    ' Nothing of this namespace is used; GeckoChat.4.vb imports it, so it has to exist.
+    ' Nothing of this namespace is used; GeckoChat.LogAndStyle.vb imports it, so it has to exist.
     Friend NotInheritable Class NamespacePlaceholder
     End Class
 End Namespace
 
 Namespace Gecko.Cookie
-    ' Nothing of this namespace is used; GeckoChat.4.vb imports it, so it has to exist.
+    ' Nothing of this namespace is used; GeckoChat.LogAndStyle.vb imports it, so it has to exist.
     Friend NotInheritable Class NamespacePlaceholder
     End Class
 End Namespace
