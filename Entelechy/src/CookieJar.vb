@@ -5,7 +5,7 @@ Public Module CookieJar
     ''' <summary>
     ''' Root element for a new jar file; used only when no file exists yet.
     ''' </summary>
-    Private Function Pottery() As XElement
+    Private Function NewJar() As XElement
         Return New XElement("COOKIEJAR")
     End Function
 
@@ -38,7 +38,7 @@ Public Module CookieJar
             Next
             If flgBreak = False Then xJar.Add(xNewCookie)
         Else
-            CookieJar = Pottery()
+            CookieJar = NewJar()
             CookieJar.Add(xNewCookie)
         End If
         ' The whole jar is rewritten on every save.

@@ -270,15 +270,15 @@ Partial Public Class GeckoChat
         Else
             If Not IsLoaded Then Return
             Try
-                Dim olshit As GeckoHtmlHtmlElement = gwBrowse.Document.DocumentElement
+                Dim root As GeckoHtmlHtmlElement = gwBrowse.Document.DocumentElement
                 ' If the content does not overflow, there is nothing to scroll, so GoDownOnFocus
                 ' is set instead.
-                If olshit.ScrollHeight = olshit.OffsetHeight Then
+                If root.ScrollHeight = root.OffsetHeight Then
                     GoDownOnFocus = True
                 Else
                     ' ScrollHeight minus OffsetHeight is the largest scroll offset, which shows
                     ' the bottom.
-                    olshit.ScrollTop = olshit.ScrollHeight - olshit.OffsetHeight
+                    root.ScrollTop = root.ScrollHeight - root.OffsetHeight
                 End If
             Catch
             End Try
@@ -362,8 +362,8 @@ Partial Public Class GeckoChat
     Private Sub EmoteCheck(ByRef Message As String, ByVal sEmote As String, ByVal sFile As String)
         ' A leading "&nbsp;" (6 characters) is swapped for one space so a first-word emote matches
         ' the " emote " and " emote" patterns. The nbsp is put back at the end.
-        Dim ThuhHead As Boolean = Message.StartsWith("&nbsp;", True, Nothing)
-        If ThuhHead Then Message = " " & Message.Substring(6)
+        Dim leadingSpace As Boolean = Message.StartsWith("&nbsp;", True, Nothing)
+        If leadingSpace Then Message = " " & Message.Substring(6)
         ' A message that is only the emote becomes just the image.
         If Message = sEmote Then
             Message = "<img src=""chrome://entelechy/skin/emote/" & sFile & ".svg"" class=""emoticon"" title=""" & sEmote & """ alt=""" & sEmote & """>"
@@ -377,7 +377,7 @@ Partial Public Class GeckoChat
             ' Handles an emote at the very end, which has no trailing space.
             If Message.Substring(Message.Length - (sEmote.Length + 1)) = " " & sEmote Then Message = Message.Substring(0, Message.Length - (sEmote.Length + 1)) & " <img src=""chrome://entelechy/skin/emote/" & sFile & ".svg"" class=""emoticon"" title=""" & sEmote & """ alt=""" & sEmote & """>"
         End If
-        If ThuhHead Then Message = "&nbsp;" & Message.Substring(1)
+        If leadingSpace Then Message = "&nbsp;" & Message.Substring(1)
     End Sub
 #End Region
 End Class

@@ -65,10 +65,10 @@ Public Class frmMain
             'Create a backup first.
             If My.Computer.FileSystem.FileExists(AppData & "\Settings.xml") Then My.Computer.FileSystem.CopyFile(AppData & "\Settings.xml", AppData & "\Settings.bak", True)
             ClearSettings()
-            For kmi As Integer = 0 To tbsProfiles.TabPages.Count - 1
-                Dim kmgui As BnetClient = tbsProfiles.TabPages(kmi).Tag
-                SaveSettings(kmi, kmgui.Config)
-                If bClose AndAlso kmgui.Status > 1 Then kmgui.BNCS_Disconnect(False)
+            For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
+                Dim client As BnetClient = tbsProfiles.TabPages(i).Tag
+                SaveSettings(i, client.Config)
+                If bClose AndAlso client.Status > 1 Then client.BNCS_Disconnect(False)
             Next
             If My.Computer.FileSystem.FileExists(AppData() & "\Settings.bak") Then My.Computer.FileSystem.DeleteFile(AppData() & "\Settings.bak")
         Catch ex As Exception
@@ -356,9 +356,9 @@ Public Class frmMain
 #Region "Menu Handlers"
     Private Sub mnuProfileConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileConnect.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim vgui As BnetClient = tbsProfiles.SelectedTab.Tag
-            If vgui.Status > 1 Then vgui.BNCS_Disconnect(False)
-            vgui.BNCS_Connect()
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            If client.Status > 1 Then client.BNCS_Disconnect(False)
+            client.BNCS_Connect()
         Else
             Using msg As New MessageFrame()
                 msg.MsgBox(Me, My.Resources.MAIN_NOPROFILES, MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
@@ -371,25 +371,25 @@ Public Class frmMain
         If Not frmAccountOptions.Visible Then frmAccountOptions.Show(Me)
     End Sub
     Private Sub AddProfile(ByVal ProfileID As Integer)
-        Dim vgui As New BnetClient
+        Dim client As New BnetClient
         Dim vTab As New TabPage
         ' show in tabs
-        vgui.Config = cfgProfiles(ProfileID)
-        vgui.Config.Parent = vgui
-        vgui.TabIndex = 99
-        vgui.TabStop = False
+        client.Config = cfgProfiles(ProfileID)
+        client.Config.Parent = client
+        client.TabIndex = 99
+        client.TabStop = False
         vTab.TabIndex = 99
         vTab.TabStop = False
-        vgui.Tag = vTab
-        vTab.Tag = vgui
+        client.Tag = vTab
+        vTab.Tag = client
         tbsProfiles.TabPages.Add(vTab)
         tbsProfiles.Visible = tbsProfiles.TabPages.Count > 0
         ' show content
-        vTab.Controls.Add(vgui)
-        vgui.Dock = DockStyle.Fill
+        vTab.Controls.Add(client)
+        client.Dock = DockStyle.Fill
 
         vTab.Text = cfgProfiles(ProfileID).Account.ProfileName
-        vgui.Index = ProfileID
+        client.Index = ProfileID
         vTab.BackColor = Color.Black
 
         AddPreviewBitmap(vTab)
@@ -422,13 +422,13 @@ Public Class frmMain
     End Sub
 
     Public Sub RemoveProfile(ByVal ProfileID As Integer)
-        Dim vgui As BnetClient = tbsProfiles.TabPages.Item(ProfileID).Tag
-        Dim config As BnetClient.cConfig = vgui.Config
+        Dim client As BnetClient = tbsProfiles.TabPages.Item(ProfileID).Tag
+        Dim config As BnetClient.cConfig = client.Config
         RemovePreviewBitmap(tbsProfiles.TabPages.Item(ProfileID))
-        vgui.Terminate()
-        tbsProfiles.TabPages.Item(ProfileID).Controls.Remove(vgui)
-        vgui.Dispose()
-        vgui = Nothing
+        client.Terminate()
+        tbsProfiles.TabPages.Item(ProfileID).Controls.Remove(client)
+        client.Dispose()
+        client = Nothing
         tbsProfiles.TabPages.Item(ProfileID).Tag = Nothing
         tbsProfiles.TabPages.Remove(tbsProfiles.TabPages.Item(ProfileID))
         RemoveSettings(ProfileID)
@@ -462,9 +462,9 @@ Public Class frmMain
                 AddProfile(i)
             Else
                 'need to reconfigure the object
-                Dim vgui As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                vgui.Config = cfgProfiles(i)
-                vgui.Config.Parent = vgui
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                client.Config = cfgProfiles(i)
+                client.Config.Parent = client
             End If
             Application.DoEvents()
         Next
@@ -483,8 +483,8 @@ Public Class frmMain
 
     Private Sub mnuProfileDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileDisconnect.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim vgui As BnetClient = tbsProfiles.SelectedTab.Tag
-            If vgui.Status > 1 Then vgui.BNCS_Disconnect(False)
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            If client.Status > 1 Then client.BNCS_Disconnect(False)
         Else
             Using msg As New MessageFrame()
                 msg.MsgBox(Me, My.Resources.MAIN_NOPROFILES, MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
@@ -498,39 +498,39 @@ Public Class frmMain
         Static dLastCheck As Date
         If tbsProfiles.TabCount > 0 Then
             For i As Integer = 0 To tbsProfiles.TabCount - 1
-                Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
                 Dim sInfo As String
-                If iBNI.IsOnline Then
-                    sInfo = ResString(My.Resources.MAIN_TAB_TOOLTIP, iBNI.BNetData.UniqueName, BNServerNames.GetGatewayName(iBNI.Config.Server, iBNI.Config.Account.Client.Product = BnetClient.GameType.WAR3 Or iBNI.Config.Account.Client.Product = BnetClient.GameType.W3XP), GameStringToName(iBNI.Config.Account.Client.Product.ToString), iBNI.Channel)
+                If client.IsOnline Then
+                    sInfo = ResString(My.Resources.MAIN_TAB_TOOLTIP, client.BNetData.UniqueName, BNServerNames.GetGatewayName(client.Config.Server, client.Config.Account.Client.Product = BnetClient.GameType.WAR3 Or client.Config.Account.Client.Product = BnetClient.GameType.W3XP), GameStringToName(client.Config.Account.Client.Product.ToString), client.Channel)
                 Else
                     sInfo = My.Resources.MAIN_TAB_TOOLTIP_OFFLINE
                 End If
                 If Not tbsProfiles.TabPages.Item(i).ToolTipText = sInfo Then
                     tbsProfiles.TabPages.Item(i).ToolTipText = sInfo
                     If bThumbs Then
-                        iBNI.ThumbView.Title = tbsProfiles.TabPages.Item(i).Text & IIf(iBNI.IsOnline, " - " & iBNI.Channel, String.Empty)
-                        iBNI.ThumbView.Tooltip = sInfo
+                        client.ThumbView.Title = tbsProfiles.TabPages.Item(i).Text & IIf(client.IsOnline, " - " & client.Channel, String.Empty)
+                        client.ThumbView.Tooltip = sInfo
                     End If
                 End If
 
                 If String.IsNullOrEmpty(tbsProfiles.TabPages.Item(i).ImageKey) OrElse Not IsNumeric(tbsProfiles.TabPages.Item(i).ImageKey) Then
                     tbsProfiles.TabPages.Item(i).ImageKey = 0
                     Using iStr As New System.Drawing.Bitmap(imlStatus.Images(tbsProfiles.TabPages.Item(i).ImageKey))
-                        If bThumbs Then iBNI.ThumbView.SetWindowIcon(iStr.GetHicon)
+                        If bThumbs Then client.ThumbView.SetWindowIcon(iStr.GetHicon)
                     End Using
                 Else
-                    If i = tbsProfiles.SelectedIndex Then iBNI.ReadMessages()
-                    If Not CDbl(tbsProfiles.TabPages.Item(i).ImageKey) = iBNI.Status Then
-                        tbsProfiles.TabPages.Item(i).ImageKey = iBNI.Status
+                    If i = tbsProfiles.SelectedIndex Then client.ReadMessages()
+                    If Not CDbl(tbsProfiles.TabPages.Item(i).ImageKey) = client.Status Then
+                        tbsProfiles.TabPages.Item(i).ImageKey = client.Status
                         Using iStr As New System.Drawing.Bitmap(imlStatus.Images(tbsProfiles.TabPages.Item(i).ImageKey))
-                            If bThumbs Then iBNI.ThumbView.SetWindowIcon(iStr.GetHicon)
+                            If bThumbs Then client.ThumbView.SetWindowIcon(iStr.GetHicon)
                         End Using
                     End If
                 End If
             Next
             mnuProfileAll.Enabled = True
-            Dim selBNI As BnetClient = tbsProfiles.SelectedTab.Tag
-            If selBNI.Status > 1 Then
+            Dim selectedClient As BnetClient = tbsProfiles.SelectedTab.Tag
+            If selectedClient.Status > 1 Then
                 mnuProfileConnect.Enabled = True
                 mnuProfileConnect.Text = ResMan.GetString("mnuProfileReconnect.Text")
                 mnuProfileDisconnect.Enabled = True
@@ -558,8 +558,8 @@ Public Class frmMain
     Private Sub mnuProfileAllConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileAllConnect.Click
         If tbsProfiles.TabCount > 0 Then
             For i As Integer = 0 To tbsProfiles.TabCount - 1
-                Dim ubni As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                If ubni.Status = 0 Or ubni.Status = 1 Then ubni.BNCS_Connect()
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                If client.Status = 0 Or client.Status = 1 Then client.BNCS_Connect()
             Next
         Else
             Using msg As New MessageFrame()
@@ -571,8 +571,8 @@ Public Class frmMain
     Private Sub mnuProfileAllDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileAllDisconnect.Click
         If tbsProfiles.TabCount > 0 Then
             For i As Integer = 0 To tbsProfiles.TabCount - 1
-                Dim ubni As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                If ubni.Status > 1 Then ubni.BNCS_Disconnect(False)
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                If client.Status > 1 Then client.BNCS_Disconnect(False)
             Next
         Else
             Using msg As New MessageFrame()
@@ -583,17 +583,17 @@ Public Class frmMain
 
     Private Sub mnuTabConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTabConnect.Click
         If selProfile > -1 Then
-            Dim ubni As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
-            If ubni.Status > 1 Then ubni.BNCS_Disconnect(False)
-            ubni.BNCS_Connect()
+            Dim client As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
+            If client.Status > 1 Then client.BNCS_Disconnect(False)
+            client.BNCS_Connect()
             selProfile = -1
         End If
     End Sub
 
     Private Sub mnuTabDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTabDisconnect.Click
         If selProfile > -1 Then
-            Dim ubni As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
-            If ubni.Status > 1 Then ubni.BNCS_Disconnect(False)
+            Dim client As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
+            If client.Status > 1 Then client.BNCS_Disconnect(False)
             selProfile = -1
         End If
     End Sub
@@ -686,8 +686,8 @@ Public Class frmMain
                 End If
             Next
             If selProfile = -1 Then Exit Sub
-            Dim ubni As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
-            If ubni.Status > 1 Then
+            Dim client As BnetClient = tbsProfiles.TabPages.Item(selProfile).Tag
+            If client.Status > 1 Then
                 mnuTabConnect.Enabled = True
                 mnuTabConnect.Text = ResMan.GetString("mnuTabReconnect.Text")
                 mnuTabDisconnect.Enabled = True
@@ -738,11 +738,11 @@ Public Class frmMain
                 End If
             Next
             If i2 > -1 Then
-                Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i2).Tag
-                If iBNI.Status > 1 Then
-                    iBNI.BNCS_Disconnect(False)
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i2).Tag
+                If client.Status > 1 Then
+                    client.BNCS_Disconnect(False)
                 Else
-                    iBNI.BNCS_Connect()
+                    client.BNCS_Connect()
                 End If
             End If
         End If
@@ -769,11 +769,11 @@ Public Class frmMain
                             If maxTab Is selTab Then
                                 UpdatePreviewBitmap(maxTab)
                             Else
-                                Dim iBNI As BnetClient = maxTab.Tag
-                                iBNI.Dock = DockStyle.None
-                                iBNI.Size = selTab.Size
+                                Dim client As BnetClient = maxTab.Tag
+                                client.Dock = DockStyle.None
+                                client.Size = selTab.Size
                                 UpdatePreviewBitmap(maxTab)
-                                iBNI.Dock = DockStyle.Fill
+                                client.Dock = DockStyle.Fill
                             End If
                         Next
                     ElseIf Me.WindowState = FormWindowState.Normal And MAXED = True Then
@@ -783,19 +783,19 @@ Public Class frmMain
                             If maxTab Is selTab Then
                                 UpdatePreviewBitmap(maxTab)
                             Else
-                                Dim iBNI As BnetClient = maxTab.Tag
-                                iBNI.Dock = DockStyle.None
-                                iBNI.Size = selTab.Size
+                                Dim client As BnetClient = maxTab.Tag
+                                client.Dock = DockStyle.None
+                                client.Size = selTab.Size
                                 UpdatePreviewBitmap(maxTab)
-                                iBNI.Dock = DockStyle.Fill
+                                client.Dock = DockStyle.Fill
                             End If
                         Next
                     End If
                     If Not bBottoms Is Nothing Then
                         For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
                             If bBottoms(i) Then
-                                Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                                iBNI.ToBottom()
+                                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                                client.ToBottom()
                             End If
                         Next
                     End If
@@ -809,8 +809,8 @@ Public Class frmMain
         If Me.Tag = "LOADED" Then
             ReDim bBottoms(tbsProfiles.TabPages.Count - 1)
             For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
-                Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                bBottoms(i) = iBNI.AtBottom()
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                bBottoms(i) = client.AtBottom()
             Next
         End If
     End Sub
@@ -821,8 +821,8 @@ Public Class frmMain
                 My.Settings.Main_Size = Me.Size
                 For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
                     If bBottoms(i) Then
-                        Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                        iBNI.ToBottom()
+                        Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                        client.ToBottom()
                     End If
                 Next
             End If
@@ -832,11 +832,11 @@ Public Class frmMain
                     If ttab Is selectedTab Then
                         UpdatePreviewBitmap(ttab)
                     Else
-                        Dim iBNI As BnetClient = ttab.Tag
-                        iBNI.Dock = DockStyle.None
-                        iBNI.Size = selectedTab.Size
+                        Dim client As BnetClient = ttab.Tag
+                        client.Dock = DockStyle.None
+                        client.Size = selectedTab.Size
                         UpdatePreviewBitmap(ttab)
-                        iBNI.Dock = DockStyle.Fill
+                        client.Dock = DockStyle.Fill
                     End If
                 Next
             End If
@@ -851,8 +851,8 @@ Public Class frmMain
             lastWindowState = Me.WindowState
             ReDim wasAtBottom(tbsProfiles.TabPages.Count - 1)
             For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
-                Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                wasAtBottom(i) = iBNI.AtBottom()
+                Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                wasAtBottom(i) = client.AtBottom()
             Next
         End If
         If m.Msg = WM_WINDOWPOSCHANGED Then
@@ -860,8 +860,8 @@ Public Class frmMain
                 lastWindowState = Me.WindowState
                 For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
                     If wasAtBottom(i) Then
-                        Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-                        iBNI.ToBottom()
+                        Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+                        client.ToBottom()
                     End If
                 Next
             End If
@@ -885,8 +885,8 @@ Public Class frmMain
 
     Private Sub mnuHelpChat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpChat.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim ubni As BnetClient = tbsProfiles.SelectedTab.Tag
-            ShowHelp(ubni, 0)
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            ShowHelp(client, 0)
         End If
     End Sub
 
@@ -896,10 +896,10 @@ Public Class frmMain
 
     Private Sub tbsProfiles_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbsProfiles.SelectedIndexChanged
         If Not tbsProfiles.SelectedTab Is Nothing Then
-            Dim ubni As BnetClient = tbsProfiles.SelectedTab.Tag
-            ubni.txtSend.Focus()
-            ubni.ReadMessages()
-            If bThumbs AndAlso TaskbarManager.Instance.TabbedThumbnail.IsThumbnailPreviewAdded(ubni.ThumbView) Then TaskbarManager.Instance.TabbedThumbnail.SetActiveTab(ubni.ThumbView)
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            client.txtSend.Focus()
+            client.ReadMessages()
+            If bThumbs AndAlso TaskbarManager.Instance.TabbedThumbnail.IsThumbnailPreviewAdded(client.ThumbView) Then TaskbarManager.Instance.TabbedThumbnail.SetActiveTab(client.ThumbView)
         End If
     End Sub
     Public Sub RefreshPreviews()
@@ -907,18 +907,18 @@ Public Class frmMain
             RemovePreviewBitmap(ttab)
             AddPreviewBitmap(ttab)
             If bThumbs Then
-                Dim ubni As BnetClient = ttab.Tag
-                If Not ubni.ThumbView Is Nothing Then
+                Dim client As BnetClient = ttab.Tag
+                If Not client.ThumbView Is Nothing Then
                     Dim title As String
-                    If ubni.IsOnline Then
-                        title = ResString(My.Resources.MAIN_TAB_TOOLTIP, ubni.BNetData.UniqueName, ubni.Config.Server, GameStringToName(ubni.Config.Account.Client.Product.ToString), ubni.Channel)
+                    If client.IsOnline Then
+                        title = ResString(My.Resources.MAIN_TAB_TOOLTIP, client.BNetData.UniqueName, client.Config.Server, GameStringToName(client.Config.Account.Client.Product.ToString), client.Channel)
                     Else
                         title = My.Resources.MAIN_TAB_TOOLTIP_OFFLINE
                     End If
-                    ubni.ThumbView.Title = ttab.Text & IIf(ubni.IsOnline, " - " & ubni.Channel, String.Empty)
-                    ubni.ThumbView.Tooltip = title
+                    client.ThumbView.Title = ttab.Text & IIf(client.IsOnline, " - " & client.Channel, String.Empty)
+                    client.ThumbView.Tooltip = title
                     Using iStr As New System.Drawing.Bitmap(imlStatus.Images(ttab.ImageKey))
-                        If bThumbs Then ubni.ThumbView.SetWindowIcon(iStr.GetHicon)
+                        If bThumbs Then client.ThumbView.SetWindowIcon(iStr.GetHicon)
                     End Using
                 End If
             End If
@@ -926,13 +926,13 @@ Public Class frmMain
     End Sub
     Private Sub AddPreviewBitmap(ByVal tabPage As TabPage)
         If TaskbarManager.IsPlatformSupported And My.Settings.TaskbarThumbs Then
-            Dim uBNI As BnetClient = tabPage.Tag
-            uBNI.ThumbView = New TabbedThumbnail(Me.Handle, tabPage.Handle)
-            AddHandler uBNI.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
-            AddHandler uBNI.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
-            AddHandler uBNI.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
-            AddHandler uBNI.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
-            TaskbarManager.Instance.TabbedThumbnail.AddThumbnailPreview(uBNI.ThumbView)
+            Dim client As BnetClient = tabPage.Tag
+            client.ThumbView = New TabbedThumbnail(Me.Handle, tabPage.Handle)
+            AddHandler client.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
+            AddHandler client.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
+            AddHandler client.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
+            AddHandler client.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
+            TaskbarManager.Instance.TabbedThumbnail.AddThumbnailPreview(client.ThumbView)
             TaskbarManager.Instance.ThumbnailToolBars.AddButtons(tabPage.Handle, ttbConnect, ttbDisconnect)
             bThumbs = True
             For Each ttab As TabPage In tbsProfiles.TabPages
@@ -947,10 +947,10 @@ Public Class frmMain
             Dim preview As TabbedThumbnail = TaskbarManager.Instance.TabbedThumbnail.GetThumbnailPreview(tabPage)
 
             If preview IsNot Nothing Then
-                Dim uBNI As BnetClient = tabPage.Tag
-                If Not uBNI.Size.IsEmpty Then
-                    Dim bmp As Bitmap = New Bitmap(uBNI.Size.Width, uBNI.Size.Height)
-                    uBNI.DrawToBitmap(bmp, New Rectangle(Point.Empty, uBNI.Size))
+                Dim client As BnetClient = tabPage.Tag
+                If Not client.Size.IsEmpty Then
+                    Dim bmp As Bitmap = New Bitmap(client.Size.Width, client.Size.Height)
+                    client.DrawToBitmap(bmp, New Rectangle(Point.Empty, client.Size))
 
                     preview.SetImage(bmp)
                 End If
@@ -960,23 +960,23 @@ Public Class frmMain
 
     Private Sub RemovePreviewBitmap(ByVal tabPage As TabPage)
         If TaskbarManager.IsPlatformSupported Then
-            Dim uBNI As BnetClient = tabPage.Tag
-            If Not uBNI.ThumbView Is Nothing Then
-                If TaskbarManager.Instance.TabbedThumbnail.IsThumbnailPreviewAdded(uBNI.ThumbView) Then TaskbarManager.Instance.TabbedThumbnail.RemoveThumbnailPreview(uBNI.ThumbView)
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
-                uBNI.ThumbView = Nothing
+            Dim client As BnetClient = tabPage.Tag
+            If Not client.ThumbView Is Nothing Then
+                If TaskbarManager.Instance.TabbedThumbnail.IsThumbnailPreviewAdded(client.ThumbView) Then TaskbarManager.Instance.TabbedThumbnail.RemoveThumbnailPreview(client.ThumbView)
+                RemoveHandler client.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
+                RemoveHandler client.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
+                RemoveHandler client.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
+                RemoveHandler client.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
+                client.ThumbView = Nothing
             End If
         Else
-            Dim uBNI As BnetClient = tabPage.Tag
-            If Not uBNI.ThumbView Is Nothing Then
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
-                RemoveHandler uBNI.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
-                uBNI.ThumbView = Nothing
+            Dim client As BnetClient = tabPage.Tag
+            If Not client.ThumbView Is Nothing Then
+                RemoveHandler client.ThumbView.TabbedThumbnailActivated, AddressOf preview_TabbedThumbnailActivated
+                RemoveHandler client.ThumbView.TabbedThumbnailClosed, AddressOf preview_TabbedThumbnailClosed
+                RemoveHandler client.ThumbView.TabbedThumbnailMaximized, AddressOf preview_TabbedThumbnailMaximized
+                RemoveHandler client.ThumbView.TabbedThumbnailMinimized, AddressOf preview_TabbedThumbnailMinimized
+                client.ThumbView = Nothing
             End If
         End If
         bThumbs = False
@@ -1034,11 +1034,11 @@ Public Class frmMain
             Dim balloonText As String = String.Empty
 
             For Each ttab As TabPage In tbsProfiles.TabPages
-                Dim iBNI As BnetClient = ttab.Tag
-                If iBNI.IsOnline Then
-                    balloonText &= ResString(My.Resources.MAIN_TRAY_BALLOON_TEXT, iBNI.Config.Account.ProfileName, iBNI.Channel)
+                Dim client As BnetClient = ttab.Tag
+                If client.IsOnline Then
+                    balloonText &= ResString(My.Resources.MAIN_TRAY_BALLOON_TEXT, client.Config.Account.ProfileName, client.Channel)
                 Else
-                    balloonText &= ResString(My.Resources.MAIN_TRAY_BALLOON_TEXT_OFFLINE, iBNI.Config.Account.ProfileName)
+                    balloonText &= ResString(My.Resources.MAIN_TRAY_BALLOON_TEXT_OFFLINE, client.Config.Account.ProfileName)
                 End If
                 balloonText &= vbNewLine
             Next
@@ -1085,16 +1085,16 @@ Public Class frmMain
         DirectCast(mnuTrayProfilesAll.DropDown, System.Windows.Forms.ToolStripDropDownMenu).ShowImageMargin = False
 
         For Each ttab As TabPage In tbsProfiles.TabPages
-            Dim iBNI As BnetClient = ttab.Tag
-            Dim mnuTrayProfilesTab As New ToolStripMenuItem(iBNI.Config.Account.ProfileName)
+            Dim client As BnetClient = ttab.Tag
+            Dim mnuTrayProfilesTab As New ToolStripMenuItem(client.Config.Account.ProfileName)
             AddHandler mnuTrayProfilesTab.MouseHover, AddressOf mnuTrayProfilesItem_MouseHover
-            mnuTrayProfilesTab.Name = iBNI.Index
-            Dim mnuTrayProfilesTabConnect As New ToolStripMenuItem(ResMan.GetString(IIf(iBNI.Status > 1, "mnuTabReconnect.Text", "mnuTabConnect.Text")))
+            mnuTrayProfilesTab.Name = client.Index
+            Dim mnuTrayProfilesTabConnect As New ToolStripMenuItem(ResMan.GetString(IIf(client.Status > 1, "mnuTabReconnect.Text", "mnuTabConnect.Text")))
             AddHandler mnuTrayProfilesTabConnect.Click, AddressOf mnuTabConnect_Click
             mnuTrayProfilesTab.DropDownItems.Add(mnuTrayProfilesTabConnect)
             Dim mnuTrayProfilesTabDisconnect As New ToolStripMenuItem(ResMan.GetString("mnuTabDisconnect.Text"))
             AddHandler mnuTrayProfilesTabDisconnect.Click, AddressOf mnuTabDisconnect_Click
-            mnuTrayProfilesTabDisconnect.Enabled = (iBNI.Status > 1)
+            mnuTrayProfilesTabDisconnect.Enabled = (client.Status > 1)
             mnuTrayProfilesTab.DropDownItems.Add(mnuTrayProfilesTabDisconnect)
             mnuTrayProfilesTab.DropDownItems.Add(New ToolStripSeparator)
             Dim mnuTrayProfilesTabOptions As New ToolStripMenuItem(ResMan.GetString("mnuTabOptions.Text"))
@@ -1118,12 +1118,12 @@ Public Class frmMain
 #Region "Timers"
     Private Sub mnuProfileOptionsPasswordReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileOptionsPasswordReset.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim iBNI As BnetClient = tbsProfiles.SelectedTab.Tag
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
             Using msg As New MessageFrame
-                If msg.MsgBox(iBNI, "Are you sure you want to reset " & iBNI.Config.Account.Username & "'s Password?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Reset Password?", Nothing, Nothing, Nothing) = MsgBoxResult.Yes Then
-                    If iBNI.Status > 1 Then iBNI.BNCS_Disconnect(False)
-                    iBNI.Config.Account.Change.PassReset = True
-                    iBNI.BNCS_Connect()
+                If msg.MsgBox(client, "Are you sure you want to reset " & client.Config.Account.Username & "'s Password?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Reset Password?", Nothing, Nothing, Nothing) = MsgBoxResult.Yes Then
+                    If client.Status > 1 Then client.BNCS_Disconnect(False)
+                    client.Config.Account.Change.PassReset = True
+                    client.BNCS_Connect()
                 End If
             End Using
         Else
@@ -1135,9 +1135,9 @@ Public Class frmMain
 
     Private Sub mnuProfileOptionsEMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileOptionsEMail.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim iBNI As BnetClient = tbsProfiles.SelectedTab.Tag
-            iBNI.gChat.DontFocus = True
-            iBNI.gChat.ShowChangeEMail(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, My.Resources.MAIN_CHANGE_EMAIL, iBNI.Config.Account.EMail)
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            client.gChat.DontFocus = True
+            client.gChat.ShowChangeEMail(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, My.Resources.MAIN_CHANGE_EMAIL, client.Config.Account.EMail)
         Else
             Using msg As New MessageFrame()
                 msg.MsgBox(Me, My.Resources.MAIN_NOPROFILES, MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
@@ -1147,9 +1147,9 @@ Public Class frmMain
 
     Private Sub mnuProfileOptionsPasswordChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuProfileOptionsPasswordChange.Click
         If tbsProfiles.TabPages.Count > 0 Then
-            Dim iBNI As BnetClient = tbsProfiles.SelectedTab.Tag
-            iBNI.gChat.DontFocus = True
-            iBNI.gChat.ShowChangePassword(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, My.Resources.MAIN_CHANGE_PASSWORD, iBNI.Config.Account.Password)
+            Dim client As BnetClient = tbsProfiles.SelectedTab.Tag
+            client.gChat.DontFocus = True
+            client.gChat.ShowChangePassword(GeckoChat.ChatType.ServiceInfo, My.Resources.PROTOCOL_BNCS, My.Resources.MAIN_CHANGE_PASSWORD, client.Config.Account.Password)
         Else
             Using msg As New MessageFrame()
                 msg.MsgBox(Me, My.Resources.MAIN_NOPROFILES, MsgBoxStyle.Critical, Nothing, Nothing, Nothing, Nothing)
@@ -1184,9 +1184,9 @@ Public Class frmMain
     Private Sub tmrInit_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrInit.Tick
         tmrInit.Enabled = False
         For i As Integer = 0 To tbsProfiles.TabPages.Count - 1
-            Dim iBNI As BnetClient = tbsProfiles.TabPages.Item(i).Tag
-            If iBNI.Config.AutoConnect And Not Command().Contains("/offline") Then
-                iBNI.BNCS_Connect()
+            Dim client As BnetClient = tbsProfiles.TabPages.Item(i).Tag
+            If client.Config.AutoConnect And Not Command().Contains("/offline") Then
+                client.BNCS_Connect()
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
             End If
