@@ -1,6 +1,6 @@
 Imports Entelechy
 
-' J02: Options ▸ Accounts (frmAccountOptions), opened as the program opens it, its buttons clicked.
+' Options ▸ Accounts (frmAccountOptions), opened as the program opens it, its buttons clicked.
 Public Class AccountOptionsTests
 
     Private Shared Function StartMain(Optional ByVal SettingsXml As String = Nothing) As String

@@ -2,7 +2,7 @@ Imports Entelechy
 Imports System.Reflection
 
 ''' <summary>
-''' J09: the account tools through the chat view's own forms and handlers against the Battle.net stand-in: password
+''' The account tools through the chat view's own forms and handlers against the Battle.net stand-in: password
 ''' change for a classic (0x31) and a WAR3 (0x55/0x56) account, a refused change from the bad-logon prompt, the e-mail
 ''' asked for, changed and used for a password reset.
 ''' </summary>
@@ -87,7 +87,7 @@ Public Class AccountToolsTests
 
 End Class
 
-''' <summary>J09: the SRP password change of a WAR3 account (0x55/0x56) from the chat view's form.</summary>
+''' <summary>The SRP password change of a WAR3 account (0x55/0x56) from the chat view's form.</summary>
 <Collection("Program")>
 Public Class AccountToolsWar3Tests
     Inherits StandInHost

@@ -1,7 +1,7 @@
 Imports Entelechy
 
 ''' <summary>
-''' J04/J05: profiles log on to the Battle.net stand-in (started here on a free loopback port) and chat with each
+''' Profiles log on to the Battle.net stand-in (started here on a free loopback port) and chat with each
 ''' other through BnetClient as frmMain hosts it.
 ''' </summary>
 <Collection("Program")>
@@ -58,7 +58,7 @@ Public Class ChatTests
         Assert.True(WaitFor(Function() Not a.lvUsers.Items.ContainsKey("bob") AndAlso ChatText(a.gChat).Contains("has left")))
     End Sub
 
-    ' J06: a whisper opens the contact's whisper window; typing there whispers back.
+    ' A whisper opens the contact's whisper window; typing there whispers back.
     <Fact>
     Public Sub AWhisperOpensTheContactsWindowWhichWhispersBack()
         Dim a As BnetClient = Online(NewClient("alice", "secret1"))

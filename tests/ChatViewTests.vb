@@ -3,7 +3,7 @@ Imports Entelechy
 Imports Gecko
 Imports ChatType = Entelechy.GeckoChat.ChatType
 
-' J05/J13: the chat view in use: it follows new lines, the wheel scrolls back, clicks reach names, join lines show.
+' The chat view in use: it follows new lines, the wheel scrolls back, clicks reach names, join lines show.
 Public Class ChatViewTests
 
     Private Shared Function Browser(ByVal Chat As GeckoChat) As GeckoWebBrowser

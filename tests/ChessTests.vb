@@ -3,7 +3,7 @@ Imports Pos = Entelechy.clsChess.PiecePos
 Imports MT = Entelechy.clsChess.MoveTypes
 
 ''' <summary>
-''' J10: chess over whispers. Two clients on the Battle.net stand-in play through their whispers, invited from the whisper
+''' Chess over whispers. Two clients on the Battle.net stand-in play through their whispers, invited from the whisper
 ''' window's user menu, the boards on frmChessBoard; the rules themselves are in ChessRulesTests below.
 ''' </summary>
 <Collection("Program")>

@@ -1,6 +1,6 @@
 Imports Ionic.Zip
 
-' J20: EUp.exe /tmp=DIR /app=DIR as Entelechy starts it at exit.
+' EUp.exe /tmp=DIR /app=DIR as Entelechy starts it at exit.
 Public Class EUpTests
 
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "eup-" & Guid.NewGuid().ToString("N"))

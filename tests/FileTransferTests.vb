@@ -2,7 +2,7 @@ Imports System.Net.Sockets
 Imports Entelechy
 
 ''' <summary>
-''' J11/J12: files over BNFTP from the stand-in (serving a folder; BannerFileDownloader always connects to port 6112,
+''' Files over BNFTP from the stand-in (serving a folder; BannerFileDownloader always connects to port 6112,
 ''' so the stand-in also listens on 127.0.0.1:6112 and these tests run one after another), the icons file, the
 ''' Help ▸ Trouble ban helper and the cookie jar.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Entelechy
 
 ''' <summary>
-''' J05/J07: the main chat's user menu (opened by a right click in the user list) for friends and squelch, the phrase
+''' The main chat's user menu (opened by a right click in the user list) for friends and squelch, the phrase
 ''' filter, the idle message and the chat log, between two clients on the Battle.net stand-in.
 ''' </summary>
 <Collection("Program")>

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Entelechy
 
-' J12: the icon cache (modIconHandler.ParseAllIcons from frmMain_Load, ParseIconsDefault from the splash), its parsers
+' The icon cache (modIconHandler.ParseAllIcons from frmMain_Load, ParseIconsDefault from the splash), its parsers
 ' and the WAR3 archive behind the W3 icon picker.
 Public Class IconTests
 

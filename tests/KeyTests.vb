@@ -1,6 +1,6 @@
 Imports Entelechy
 
-' The key store's rules: clsKey reads and rebuilds the three key formats (J02, key store).
+' The key store's rules: clsKey reads and rebuilds the three key formats.
 Public Class KeyTests
 
     <Fact>

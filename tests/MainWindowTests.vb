@@ -1,7 +1,7 @@
 Imports Entelechy
 Imports System.Reflection
 
-' J14/J17: the main window's tab order, Help ▸ Chat and Profile ▸ History, on frmMain as the program starts it.
+' The main window's tab order, Help ▸ Chat and Profile ▸ History, on frmMain as the program starts it.
 <Collection("Program")>
 Public Class MainWindowTests
 
@@ -103,7 +103,7 @@ Public Class MainWindowTests
 
 End Class
 
-' J17: Profile ▸ Refresher against the Battle.net stand-in.
+' Profile ▸ Refresher against the Battle.net stand-in.
 <Collection("Program")>
 Public Class RefresherTests
     Inherits StandInHost

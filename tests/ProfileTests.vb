@@ -1,6 +1,6 @@
 Imports Entelechy
 
-''' <summary>J08: profiles opened through BnetClient.GetUIProfile against the Battle.net stand-in and its user data.</summary>
+''' <summary>Profiles opened through BnetClient.GetUIProfile against the Battle.net stand-in and its user data.</summary>
 Public Module ProfileHelpers
     ''' <summary>A line of the stand-in's user data file (its key's backslashes escaped).</summary>
     Function UserLine(account As String, key As String, value As String) As String

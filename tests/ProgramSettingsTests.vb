@@ -1,6 +1,6 @@
 Imports Entelechy
 
-' J03: Options ▸ Settings (frmSettings) saves its options to My.Settings and applies them.
+' Options ▸ Settings (frmSettings) saves its options to My.Settings and applies them.
 Public Class ProgramSettingsTests
 
     <Fact>

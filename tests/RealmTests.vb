@@ -1,7 +1,7 @@
 Imports Entelechy
 
 ''' <summary>
-''' J18: a D2DV profile with Realm on logs on to the stand-in's realm (MCP) after the chat log-on and enters chat as
+''' A D2DV profile with Realm on logs on to the stand-in's realm (MCP) after the chat log-on and enters chat as
 ''' its character; an account without characters is told so.
 ''' </summary>
 <Collection("Program")>

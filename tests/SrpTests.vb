@@ -2,7 +2,7 @@ Imports Entelechy
 Imports System.Numerics
 
 ''' <summary>
-''' J04: WAR3 profiles log on to the Battle.net stand-in (started here on a free loopback port) with SRP (logon type 2),
+''' WAR3 profiles log on to the Battle.net stand-in (started here on a free loopback port) with SRP (logon type 2),
 ''' and the client's SRP numbers against the formulas.
 ''' </summary>
 <Collection("Program")>

@@ -1,6 +1,6 @@
 Imports Entelechy
 
-' J01: start-up through frmMain_Load, as the program's own start runs it.
+' Start-up through frmMain_Load, as the program's own start runs it.
 <Collection("Program")>
 Public Class StartupTests
 

@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports Entelechy
 Imports Ionic.Zip
 
-' J13 link titles, J15 updates, J16 crash report and J17's comment, over the web stand-in run on a free port.
+' Link titles, updates, the crash report and the comment, over the web stand-in run on a free port.
 <Collection("Program")>
 Public Class WebTests
     Implements IDisposable
@@ -109,7 +109,7 @@ Public Class WebTests
         Assert.Contains("description=nice work", Uri.UnescapeDataString(posts(2).Replace("+", " ")))
     End Sub
 
-    ' J16 after a crash at start: a cut-off ver.xml throws in frmMain_Load with the splash up. The crash dialog's Ignore
+    ' After a crash at start: a cut-off ver.xml throws in frmMain_Load with the splash up. The crash dialog's Ignore
     ' goes on; Profile ▸ Exit then closes the splash, which puts a Settings.bak back and leaves the end to the exit.
     <Fact>
     Public Sub AfterACrashAtStartIgnoreGoesOnAndExitRestoresTheBackup()
