@@ -20,18 +20,20 @@ Public Class ChessTests
         EnsurePieces()
         Entelechy.My.MyProject.Forms.frmChessBoard = Nothing
         ' Every message box the chess code shows is answered Yes (or OK) as soon as it shows.
+        ' A box already answered stays on its host while a box shown after it waits, so it is passed over.
         AddHandler Answerer.Tick, Sub()
                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                          Dim b As Button = f.Controls.Find("cmdYes", True).Concat(f.Controls.Find("cmdOK", True)).OfType(Of Button).FirstOrDefault
-                                          If b Is Nothing Then Continue For
-                                          Dim box As Control = b
-                                          Do Until TypeOf box Is GroupBox
-                                              box = box.Parent
-                                          Loop
-                                          Asked.Add(box.Controls.Find("lblMessage", True).First.Text)
-                                          If Not Shown(b) Then Cut.Add(Asked.Last)
-                                          Click(b)
-                                          Exit Sub
+                                          For Each b As Button In f.Controls.Find("cmdYes", True).Concat(f.Controls.Find("cmdOK", True)).OfType(Of Button)
+                                              Dim box As Control = b
+                                              Do Until TypeOf box Is GroupBox
+                                                  box = box.Parent
+                                              Loop
+                                              If CInt(box.Tag) <> 0 Then Continue For
+                                              Asked.Add(box.Controls.Find("lblMessage", True).First.Text)
+                                              If Not Shown(b) Then Cut.Add(Asked.Last)
+                                              Click(b)
+                                              Exit Sub
+                                          Next
                                       Next
                                   End Sub
         Answerer.Start()
