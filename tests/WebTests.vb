@@ -118,41 +118,57 @@ Public Class WebTests
         Serve(UpdateURL, "<?xml version=""1.0""?><verfile><updates><file path=""a"" ver=""2")
         StartupTests.QuietStart()
         Global.Entelechy.My.MySettings.Default.StartupUpdates = True
-        ' The application framework's part: the splash shown, and a form's exception handed to the crash dialog.
-        Dim app = Global.Entelechy.My.MyProject.Application
-        Dim unhandled As MethodInfo = app.GetType.GetMethod("OnUnhandledException", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Dim failed As Threading.ThreadExceptionEventHandler =
-            Sub(s, a) unhandled.Invoke(app, {New ApplicationServices.UnhandledExceptionEventArgs(True, a.Exception)})
-        Dim splash As frmSplash = Global.Entelechy.My.MyProject.Forms.frmSplash
-        Dim main As frmMain = Global.Entelechy.My.MyProject.Forms.frmMain
-        Dim ignored As Boolean = False
-        Using ignore As New Timer With {.Interval = 50}
-            AddHandler ignore.Tick, Sub()
-                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Error in Entelechy").ToList
-                                            ignored = True
-                                            box.Controls(0).Controls.OfType(Of Button).First(Function(b) b.Text = "Ignore and Continue").PerformClick()
-                                        Next
-                                    End Sub
-            AddHandler Application.ThreadException, failed
-            Try
-                ' What an earlier test's exit left in the queue goes first, as at a fresh start: the crash dialog's loop
-                ' would take its quit and leave the forms disabled.
-                Application.DoEvents()
-                splash.Show()
-                ignore.Start()
-                main.Show()
-                Assert.True(ignored)
-                Assert.True(main.Visible AndAlso splash.Visible)
-                File.WriteAllText(Path.Combine(dir, "Settings.bak"), StartupTests.TwoProfiles)
-                main.mnuProfileExit.PerformClick()
-                Assert.True(splash.IsDisposed AndAlso main.IsDisposed)
-                Assert.Contains("alice", File.ReadAllText(Path.Combine(dir, "Settings.xml")))
-                Assert.False(File.Exists(Path.Combine(dir, "Settings.bak")))
-            Finally
-                RemoveHandler Application.ThreadException, failed
-                Global.Entelechy.My.MySettings.Default.StartupUpdates = False
-            End Try
+        ' The start runs on a thread of its own, with its own message queue, as at a fresh start: a quit that an earlier
+        ' test's Application.Exit posted would end the crash dialog's loop unanswered and leave the forms disabled. A
+        ' control made here first makes the windows that all threads share (the driver's and the one that carries async
+        ' results back), so they do not belong to that thread, which ends with the test.
+        Using c As New Control
+            c.CreateControl()
         End Using
+        Dim failure As Exception = Nothing
+        Dim start As New Threading.Thread(
+            Sub()
+                Try
+                    ' The application framework's part: the splash shown, and a form's exception handed to the crash dialog.
+                    Dim app = Global.Entelechy.My.MyProject.Application
+                    Dim unhandled As MethodInfo = app.GetType.GetMethod("OnUnhandledException", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    Dim failed As Threading.ThreadExceptionEventHandler =
+                        Sub(s, a) unhandled.Invoke(app, {New ApplicationServices.UnhandledExceptionEventArgs(True, a.Exception)})
+                    Dim splash As frmSplash = Global.Entelechy.My.MyProject.Forms.frmSplash
+                    Dim main As frmMain = Global.Entelechy.My.MyProject.Forms.frmMain
+                    Dim ignored As Boolean = False
+                    Using ignore As New Timer With {.Interval = 50}
+                        AddHandler ignore.Tick, Sub()
+                                                    For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Error in Entelechy").ToList
+                                                        ignored = True
+                                                        box.Controls(0).Controls.OfType(Of Button).First(Function(b) b.Text = "Ignore and Continue").PerformClick()
+                                                    Next
+                                                End Sub
+                        AddHandler Application.ThreadException, failed
+                        Try
+                            splash.Show()
+                            ignore.Start()
+                            main.Show()
+                            Assert.True(ignored)
+                            Assert.True(main.Visible AndAlso splash.Visible)
+                            File.WriteAllText(Path.Combine(dir, "Settings.bak"), StartupTests.TwoProfiles)
+                            main.mnuProfileExit.PerformClick()
+                            Assert.True(splash.IsDisposed AndAlso main.IsDisposed)
+                            Assert.Contains("alice", File.ReadAllText(Path.Combine(dir, "Settings.xml")))
+                            Assert.False(File.Exists(Path.Combine(dir, "Settings.bak")))
+                        Finally
+                            RemoveHandler Application.ThreadException, failed
+                            Global.Entelechy.My.MySettings.Default.StartupUpdates = False
+                        End Try
+                    End Using
+                Catch ex As Exception
+                    failure = ex
+                End Try
+            End Sub)
+        start.SetApartmentState(Threading.ApartmentState.STA)
+        start.Start()
+        start.Join()
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
     <Fact>
