@@ -123,7 +123,11 @@ Public Class RefresherTests
                 f.cmbGateway.Text = a.Item3
                 f.cmdAdd.PerformClick()
             Next
-            Assert.Equal({"alice", "bob"}, XElement.Load(Path.Combine(AppData, "Settings.xml")).Descendants("USERNAME").Select(Function(x) x.Value).ToArray)
+            Dim saved As XElement = XElement.Load(Path.Combine(AppData, "Settings.xml"))
+            Assert.Equal({"alice", "bob"}, saved.Descendants("USERNAME").Select(Function(x) x.Value).ToArray)
+            ' The passwords are stored encrypted, as a profile's are.
+            Assert.Empty(saved.Descendants("PASSWORD"))
+            Assert.Equal("secret1", StoredPassword.Decrypt(saved.Descendants("PASSCRYPT").First.Value))
             f.cmdRefresh.PerformClick()
             Assert.True(WaitFor(Function() f.lvAccounts.Items.Cast(Of ListViewItem).All(Function(i) i.SubItems(3).Text.StartsWith("Refreshed") OrElse i.SubItems(3).Text.StartsWith("Failed")), 20000))
             Assert.StartsWith("Refreshed: logged on as alice", f.lvAccounts.Items(0).SubItems(3).Text)
@@ -134,6 +138,9 @@ Public Class RefresherTests
             f.lvAccounts.Items(1).Selected = True
             f.cmdRemove.PerformClick()
             Assert.Equal({"alice"}, XElement.Load(Path.Combine(AppData, "Settings.xml")).Descendants("USERNAME").Select(Function(x) x.Value).ToArray)
+            ' The remove read the list back, password included.
+            f.cmdRefresh.PerformClick()
+            Assert.True(WaitFor(Function() f.lvAccounts.Items(0).SubItems(3).Text.StartsWith("Refreshed"), 20000))
         Finally
             f.Close()
         End Try

@@ -64,6 +64,15 @@ Public Class StartupTests
         Assert.True(c.Idle.IdleOn)
         Assert.Equal(CUShort(5), c.Idle.IdleTime)
         Assert.Equal("/me is idle", c.Idle.IdleText)
+        ' A profile whose CONNECTION has no PRODUCT still loads.
+        saved.Descendants("CONNECTION").Last.Element("PRODUCT").Remove()
+        saved.Save(Path.Combine(dir, "Settings.xml"))
+        modSettings.LoadSettings(1, c)
+        Assert.Equal("bob", c.Account.Username)
+        ' The conversions under the stored passwords answer input without digits with their message.
+        Assert.Equal(Global.Entelechy.My.Resources.CONVERT_BINARY_LENGTH_ERR, NumericConversions.BtoD("none"))
+        Assert.Equal(Global.Entelechy.My.Resources.CONVERT_DECIMAL_LENGTH_ERR, NumericConversions.DtoB(""))
+        Assert.Equal(Global.Entelechy.My.Resources.CONVERT_HEXADECIMAL_LENGTH_ERR, NumericConversions.HtoD("xyz"))
     End Sub
 
     <Fact>

@@ -19,6 +19,7 @@ Public Module NumericConversions
     Public Function BtoD(ByVal inBin As String) As String
         Dim allowed() As Char = New Char() {"0"c, "1"c}
         Cleanup(inBin, allowed)
+        If inBin.Length = 0 Then Return My.Resources.CONVERT_BINARY_LENGTH_ERR
         If inBin.Length > 8 Then
             If inBin.Length Mod 8 = 0 Then
                 Dim outDec As String = String.Empty
@@ -43,6 +44,7 @@ Public Module NumericConversions
     Public Function BtoH(ByVal inBin As String) As String
         Dim allowed() As Char = New Char() {"0"c, "1"c}
         Cleanup(inBin, allowed)
+        If inBin.Length = 0 Then Return My.Resources.CONVERT_BINARY_LENGTH_ERR
         If inBin.Length > 8 Then
             If inBin.Length Mod 8 = 0 Then
                 Dim outHex As String = String.Empty
@@ -67,6 +69,7 @@ Public Module NumericConversions
     Public Function BtoT(ByVal inBin As String) As String
         Dim allowed() As Char = New Char() {"0"c, "1"c}
         Cleanup(inBin, allowed)
+        If inBin.Length = 0 Then Return My.Resources.CONVERT_BINARY_LENGTH_ERR
         If inBin.Length > 8 Then
             If inBin.Length Mod 8 = 0 Then
                 Dim outText As String = String.Empty
@@ -93,6 +96,7 @@ Public Module NumericConversions
         Dim allowed() As Char = New Char() {"0"c, "1"c, "2"c, "3"c, "4"c, _
                                                     "5"c, "6"c, "7"c, "8"c, "9"c}
         Cleanup(inDec, allowed)
+        If inDec.Length = 0 Then Return My.Resources.CONVERT_DECIMAL_LENGTH_ERR
         If inDec.Length > 3 Then
             If inDec.Length Mod 3 = 0 Then
                 Dim outBin As String = String.Empty
@@ -118,6 +122,7 @@ Public Module NumericConversions
         Dim allowed() As Char = New Char() {"0"c, "1"c, "2"c, "3"c, "4"c, _
                                                     "5"c, "6"c, "7"c, "8"c, "9"c}
         Cleanup(inDec, allowed)
+        If inDec.Length = 0 Then Return My.Resources.CONVERT_DECIMAL_LENGTH_ERR
         If inDec.Length > 3 Then
             If inDec.Length Mod 3 = 0 Then
                 Dim outHex As String = String.Empty
@@ -151,6 +156,7 @@ Public Module NumericConversions
             Dim allowed() As Char = New Char() {"0"c, "1"c, "2"c, "3"c, "4"c, _
                                                         "5"c, "6"c, "7"c, "8"c, "9"c}
             Cleanup(inDec, allowed)
+            If inDec.Length = 0 Then Return My.Resources.CONVERT_DECIMAL_LENGTH_ERR
             If inDec.Length > 3 Then
                 If inDec.Length Mod 3 = 0 Then
                     Dim outText As String = String.Empty
@@ -177,6 +183,7 @@ Public Module NumericConversions
                                                     "5"c, "6"c, "7"c, "8"c, "9"c, _
                                                     "A"c, "B"c, "C"c, "D"c, "E"c, "F"c}
         Cleanup(inHex, allowed)
+        If inHex.Length = 0 Then Return My.Resources.CONVERT_HEXADECIMAL_LENGTH_ERR
         If inHex.Length > 2 Then
             If inHex.Length Mod 2 = 0 Then
                 Dim outBin As String = String.Empty
@@ -204,6 +211,7 @@ Public Module NumericConversions
                                                     "5"c, "6"c, "7"c, "8"c, "9"c, _
                                                     "A"c, "B"c, "C"c, "D"c, "E"c, "F"c}
         Cleanup(inHex, allowed)
+        If inHex.Length = 0 Then Return My.Resources.CONVERT_HEXADECIMAL_LENGTH_ERR
         If inHex.Length > 2 Then
             If inHex.Length Mod 2 = 0 Then
                 Dim outDec As String = String.Empty

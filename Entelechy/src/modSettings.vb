@@ -108,7 +108,7 @@ Module modSettings
                             If Not xCONNECTION.Element("PRODUCT") Is Nothing Then
                                 Settings.Account.Client.Product = CType([Enum].Parse(GetType(BnetClient.GameType), xCONNECTION.Element("PRODUCT").Value), BnetClient.GameType)
                             End If
-                            If xCONNECTION.Element("PRODUCT").HasAttributes Then
+                            If Not xCONNECTION.Element("PRODUCT") Is Nothing AndAlso xCONNECTION.Element("PRODUCT").HasAttributes Then
                                 If Not xCONNECTION.Element("PRODUCT").Attribute("SPAWN") Is Nothing Then Settings.Account.Client.Spawn = xCONNECTION.Element("PRODUCT").Attribute("SPAWN").Value
                             End If
                             If Not xCONNECTION.Element("STATSTRING") Is Nothing Then
@@ -621,7 +621,7 @@ Module modSettings
         Dim xRefresh As New XElement("REFRESH_ACCOUNTS")
         If Not Usernames Is Nothing AndAlso Usernames.Count > 0 Then
             For i = 0 To Usernames.Count - 1
-                Dim xAcc As XElement = New XElement("ACCOUNT", {New XElement("USERNAME", Usernames(i)), New XElement("PASSWORD", Passwords(i)), New XElement("PROD", Prods(i)), New XElement("GATEWAY", Gateways(i))})
+                Dim xAcc As XElement = New XElement("ACCOUNT", {New XElement("USERNAME", Usernames(i)), New XElement("PASSCRYPT", StoredPassword.Encrypt(If(Passwords(i), String.Empty))), New XElement("PROD", Prods(i)), New XElement("GATEWAY", Gateways(i))})
                 xRefresh.Add(xAcc)
             Next
         End If
@@ -661,6 +661,7 @@ Module modSettings
                         ' or Nothing when there is none.
                         Usernames(i) = Refreshers(i).Elements("USERNAME").Value
                         Passwords(i) = Refreshers(i).Elements("PASSWORD").Value
+                        If Not Refreshers(i).Element("PASSCRYPT") Is Nothing Then Passwords(i) = StoredPassword.Decrypt(Refreshers(i).Element("PASSCRYPT").Value)
                         Prods(i) = CChar(Refreshers(i).Elements("PROD").Value)
                         Gateways(i) = Refreshers(i).Elements("GATEWAY").Value
                     Next
