@@ -228,6 +228,11 @@ Public Class ChessRulesTests
             Assert.Equal(MT.Invalid, Move(c, "G7", "G8", True))
         End Using
         Assert.Equal(clsChess.PieceType.Pawn, c.GetPieceType(New Pos("G7")))
+        ' A board passed in is the one moved on, though the game's own D4 is empty.
+        Dim d As New clsChess.BoardData With {.ubWhite = New Pos("E1").ToBitBoard Or New Pos("D4").ToBitBoard, .ubBlack = New Pos("E8").ToBitBoard,
+                                              .ubKing = New Pos("E1").ToBitBoard Or New Pos("E8").ToBitBoard, .ubRook = New Pos("D4").ToBitBoard}
+        Assert.Equal(MT.Move, New clsChess().MovePiece(New Pos("D4"), New Pos("H4"), True, Color.White, d))
+        Assert.Equal(clsChess.PieceType.Rook, c.GetPieceType(New Pos("H4"), d))
     End Sub
 
     <Fact>

@@ -686,7 +686,7 @@ Public Class clsChess
 
         'At this point, everything regarding check/checkmate/... already has been checked
 
-        Select Case GetPieceType(fromPos)
+        Select Case GetPieceType(fromPos, fromData)
             Case PieceType.Pawn
                 If (FieldPawn_Move(fromPos, isWhite, fromData) And toPos.ToBitBoard) Then
                     'GetFlags
