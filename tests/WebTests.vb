@@ -192,6 +192,16 @@ Public Class WebTests
                 Dim doc = GetType(GeckoChat).GetProperty("gwBrowse", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(chat).Document
                 Assert.True(WaitFor(Function() CType(doc.GetElementsByName("URL"), IEnumerable(Of Gecko.GeckoHtmlElement)).Any(Function(a) a.GetAttribute("title") = t.Item2)), t.Item2)
             Next
+            ' The image linked again is shown from the cache, here with a stored size of 2.5 GB.
+            Dim grabber As Object = GetType(GeckoChat).GetField("_titleGrabber", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(chat)
+            Dim cache As ArrayList = grabber.GetType.GetField("TitleList", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(grabber)
+            Dim cached As ValueType = cache(1)
+            cached.GetType.GetField("Title").SetValue(cached, "image/png (2.5 GB)")
+            cache(1) = cached
+            Dim pic As String = $"http://127.0.0.1:{Port}/pic.png"
+            chat.AddChat(GeckoChat.ChatType.UserChat, "al", "again " & pic)
+            Dim page = GetType(GeckoChat).GetProperty("gwBrowse", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(chat).Document
+            Assert.True(WaitFor(Function() CType(page.GetElementsByName("URL"), IEnumerable(Of Gecko.GeckoHtmlElement)).Any(Function(a) a.GetAttribute("href") = "##" & pic AndAlso a.GetAttribute("title") = "image/png (2.5 GB)")))
         End Using
     End Sub
 

@@ -8,7 +8,7 @@ Partial Public Class GeckoChat
     ''' Events may arrive off the UI thread; they are re-posted with BeginInvoke before the document
     ''' is touched. Any failure while building previews is swallowed.
     ''' </summary>
-    Private Sub titleGrabber_UpdateHTMLObject(ByVal URL As String, ByVal ContentType As String, ByVal ContentLength As UInt32) Handles titleGrabber.UpdateHTMLObject
+    Private Sub titleGrabber_UpdateHTMLObject(ByVal URL As String, ByVal ContentType As String, ByVal ContentLength As ULong) Handles titleGrabber.UpdateHTMLObject
         If InvokeRequired Then
             BeginInvoke(New titleGrabber_UpdateHTMLObjectCallBack(AddressOf titleGrabber_UpdateHTMLObject), URL, ContentType, ContentLength)
         Else

@@ -360,7 +360,7 @@ Partial Public Class GeckoChat
           RaiseEvent UpdateHTMLTitle(tItem.URL, tItem.Title)
         Case 1, 2, 3, 4 'file types
           '--- attempt to extract the file size in bytes
-          Dim sTitle As String = tItem.Title : Dim fSize As Integer = 0
+          Dim sTitle As String = tItem.Title : Dim fSize As ULong = 0
           ' YouTube titles are passed through whole with a size of 0.
           If sTitle.Contains(" - YouTube") Then '--- youtube videos
           ElseIf sTitle.Contains("(") Then '--- attachments
@@ -375,11 +375,11 @@ Partial Public Class GeckoChat
               Dim sSymbol As String = sIndex.Substring(sIndex.LastIndexOf(" "c) + 1)
               sIndex = sIndex.Substring(0, sIndex.LastIndexOf(" "c))
               Select Case sSymbol.ToLower
-                Case "b" : fSize = CInt(sIndex)
-                Case "kb" : fSize = CInt(CDbl(sIndex) * 1024)
-                Case "mb" : fSize = CInt(CDbl(sIndex) * 1024 * 1024)
-                Case "gb" : fSize = CInt(CDbl(sIndex) * 1024 * 1024 * 1024)
-                Case "tb" : fSize = CInt(CDbl(sIndex) * 1024 * 1024 * 1024 * 1024)
+                Case "b" : fSize = CULng(sIndex)
+                Case "kb" : fSize = CULng(CDbl(sIndex) * 1024)
+                Case "mb" : fSize = CULng(CDbl(sIndex) * 1024 * 1024)
+                Case "gb" : fSize = CULng(CDbl(sIndex) * 1024 * 1024 * 1024)
+                Case "tb" : fSize = CULng(CDbl(sIndex) * 1024 * 1024 * 1024 * 1024)
                 Case Else : fSize = Nothing : sTitle = tItem.Title
               End Select
             Else

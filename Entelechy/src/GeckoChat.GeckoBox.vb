@@ -280,7 +280,7 @@ Partial Public Class GeckoChat
     Private Delegate Sub HideMessagesCallBack(ByVal Username As String, ByVal Hide As Boolean)
     Private Delegate Sub ReconnectAlertCallBack(ByVal Message As String, ByVal Left As UShort)
     Private Delegate Sub TerminateProgressCallBack(ByVal sID As String, ByVal sMessage As String)
-    Private Delegate Sub titleGrabber_UpdateHTMLObjectCallBack(ByVal URL As String, ByVal ContentType As String, ByVal ContentLength As UInteger)
+    Private Delegate Sub titleGrabber_UpdateHTMLObjectCallBack(ByVal URL As String, ByVal ContentType As String, ByVal ContentLength As ULong)
     Private Delegate Sub titleGrabber_UpdateHTMLTitleCallBack(ByVal sID As String, ByVal sMessage As String)
     Private Delegate Sub UpdateProgressCallBack(ByVal sID As String, ByVal sMessage As String)
     Private Delegate Sub ToggleJoinLeave2CallBack(ByVal Enable As Boolean)

@@ -24,7 +24,7 @@ Partial Public Class GeckoChat
         ''' UpdateHTMLObject reports media files with their Content-Type and length, and video links
         ''' with their title and 0.
         ''' </summary>
-        Public Delegate Sub UpdateHTMLObjectEventHandler(URL As String, ContentType As String, ContentLength As UInteger)
+        Public Delegate Sub UpdateHTMLObjectEventHandler(URL As String, ContentType As String, ContentLength As ULong)
         Public Delegate Sub UpdateHTMLTitleEventHandler(URL As String, Title As String)
 
         ''' <summary>
