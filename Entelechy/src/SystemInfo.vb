@@ -104,7 +104,7 @@ Public Class SystemInfo
             output &= ResString(My.Resources.SYSINFO_VID, _
                          obj.GetPropertyValue("Name").ToString, _
                          ByteSize(obj.GetPropertyValue("AdapterRAM")), _
-                         obj.GetPropertyValue("AdapterDACType").ToString) & vbCrLf
+                         CStr(obj.GetPropertyValue("AdapterDACType"))) & vbCrLf
         Next obj
 
         ' Where the key is missing (no such registry here) there is no monitor to list.
