@@ -69,7 +69,7 @@ Public Class StartupTests
         saved.Save(Path.Combine(dir, "Settings.xml"))
         modSettings.LoadSettings(1, c)
         Assert.Equal("bob", c.Account.Username)
-        ' The conversions under the stored passwords answer input without digits with their message.
+        ' The binary, decimal and hex conversions answer input without digits with their message.
         Assert.Equal(Global.Entelechy.My.Resources.CONVERT_BINARY_LENGTH_ERR, NumericConversions.BtoD("none"))
         Assert.Equal(Global.Entelechy.My.Resources.CONVERT_DECIMAL_LENGTH_ERR, NumericConversions.DtoB(""))
         Assert.Equal(Global.Entelechy.My.Resources.CONVERT_HEXADECIMAL_LENGTH_ERR, NumericConversions.HtoD("xyz"))
